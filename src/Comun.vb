@@ -372,7 +372,7 @@ Public Class Comun
     ''' Every tab opened through these helpers gets Diseño for layouts and a handler that queues an
     ''' error email.
     ''' </summary>
-    Friend Shared Sub AbrirUcCL(Aplicacion As tsWPF.IApCabLin, DocumentGroup As DevExpress.Xpf.Docking.DocumentGroup, TagsApARefrescar() As String, dcfg As tsl5.Datos.DatosConfiguracionCliente, dcn As tsl5.Datos.DatosConexionCliente, NumeroBD As Integer, dsc As tsl5.Datos.DatosSesionCliente, OtrosParametros As String, ValorCampoIndice As Object, Optional SoloUnNuevo As Boolean = True)
+    Friend Shared Sub AbrirUcCL(Aplicacion As tsWPF.IApCabLin, DocumentGroup As DevExpress.Xpf.Docking.DocumentGroup, Optional TagsApARefrescar() As String = Nothing, Optional dcfg As tsl5.Datos.DatosConfiguracionCliente = Nothing, Optional dcn As tsl5.Datos.DatosConexionCliente = Nothing, Optional NumeroBD As Integer = 0, Optional dsc As tsl5.Datos.DatosSesionCliente = Nothing, Optional OtrosParametros As String = "", Optional ValorCampoIndice As Object = Nothing, Optional SoloUnNuevo As Boolean = True)
         tsWPF.ApCabLin.AbrirUcCL(Aplicacion, DocumentGroup, TagsApARefrescar, dcfg, dcn, NumeroBD, dsc, OtrosParametros, ValorCampoIndice, SoloUnNuevo, Nothing, AddressOf Diseño, AddressOf Comun.ErrorNoControladoApCL)
     End Sub
 

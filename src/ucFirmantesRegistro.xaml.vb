@@ -53,7 +53,7 @@ Partial Public Class ucFirmantesRegistro : Implements IApLineas
         End Try
     End Sub
 
-    Public Sub Nuevo()
+    Public Sub Nuevo() Implements IApLineas.Nuevo
         Dim uc = New ucFirmanteRegistro
         Dim w = DirectCast(Window.GetWindow(Me), dxwInicio)
 

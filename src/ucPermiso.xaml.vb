@@ -22,7 +22,7 @@ Public Class ucPermiso : Implements IApCabLin
         Dim pts As PropiedadesTS = sender.parent.propiedadests
 
         If pts IsNot Nothing Then
-            Dim permiso As bdBELTERIA.permisos = apCL.DataContext
+            Dim permiso As bdBELTERIA.Seguridad.permisos = apCL.DataContext
 
             Select Case pts.NombreCampo.ToLower
 
@@ -88,7 +88,7 @@ Public Class ucPermiso : Implements IApCabLin
 
     'obtiene el titulo para la pestaña, según id principal
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
-        Dim permiso As bdBELTERIA.permisos = apCL.DataContext
+        Dim permiso As bdBELTERIA.Seguridad.permisos = apCL.DataContext
         Return permiso.CodigoPermiso
     End Function
 
@@ -111,11 +111,11 @@ Public Class ucPermiso : Implements IApCabLin
     Public Function ObtieneDataContext(ValorCampoIndice As Object,
                                        Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
 
-        Dim permiso As bdBELTERIA.permisos
+        Dim permiso As bdBELTERIA.Seguridad.permisos
 
         ' Nothing means a new record; the new permiso is not added to bd here.
         If ValorCampoIndice Is Nothing Then
-            permiso = New bdBELTERIA.permisos
+            permiso = New bdBELTERIA.Seguridad.permisos
         Else
             Dim idPermiso As Integer = ValorCampoIndice
             ' First throws if no permiso has this id; the index value must convert to Integer.

@@ -62,7 +62,7 @@ Public Class ucPermisos
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As tsl5.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As tsl5.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         bd = Utilidades.NuevaConexion
         Return bd
     End Function

@@ -321,7 +321,7 @@ Public Class ucPlantillas
                                 .Items.Add(dp)
 
                             End If
-                            dm.DockController.Activate(dp)
+                            Comun.dwi.dm.DockController.Activate(dp)
                         End With
                     Catch ex As Exception
                         DXMessageBox.Show(ex.Message, "Error ucPlantillas.EditarPlantilla")

@@ -72,7 +72,7 @@ Public Class ucRegistroSalida
             ' once.
             validadores = personas.Union(personasNecesarias).ToList
             Dim ListaValidadores As New List(Of RemitenteRS)
-            For Each val In validadores
+            For Each val As bdBELTERIA.personas In validadores
                 Dim det As New RemitenteRS
                 With det
                     .idPersona = val.idPersona
@@ -149,7 +149,7 @@ Public Class ucRegistroSalida
 
                 Dim validadores = personas.Union(personasNecesarias).ToList
                 Dim ListaValidadores As New List(Of RemitenteRS)
-                For Each val In validadores
+                For Each val As bdBELTERIA.personas In validadores
                     Dim det As New RemitenteRS
                     With det
                         .idPersona = val.idPersona
@@ -513,7 +513,7 @@ Public Class ucRegistroSalida
             If re.idCorreoAvisoNoDescarga IsNot Nothing Then
                 Dim uc As New ucCorreo(re.idCorreoAvisoNoDescarga)
 
-                Comun.Abrirtsuc(uc)
+                Comun.Abrirtsuc(uc, "")
             End If
         Catch ex As Exception
             DXMessageBox.Show(ex.Message, "Atención")
@@ -804,7 +804,7 @@ Public Class ucRegistroSalida
                 If validadores.Count = 0 Then
                     Cancelar = DXMessageBox.Show("Atención. No ha seleccionado ningún validador para este registro de salida. Si continúa será registrado con la firma del Presidiente. ¿Desea Continuar?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.No
                 End If
-                For Each val In validadores
+                For Each val As RemitenteRS In validadores
                     If Not re.validadoresregistrosalida.Any(Function(x) x.firmantesregistro IsNot Nothing AndAlso x.firmantesregistro.idPersona = val.idPersona) Then
                         Dim vali As New validadoresregistrosalida
                         vali.idFirmante = (From x In bd.firmantesregistro Where x.idPersona = val.idPersona).First.idFirmante
@@ -1049,7 +1049,7 @@ Public Class ucRegistroSalida
 
                         ' Validators and recipients are copied by id only. Their validation dates
                         ' are not carried over.
-                        For Each val In re.validadoresregistrosalida
+                        For Each val As validadoresregistrosalida In re.validadoresregistrosalida
                             Dim vali As New validadoresregistrosalida
                             vali.idFirmante = val.idFirmante
                             res.validadoresregistrosalida.Add(vali)

@@ -58,13 +58,13 @@ Public Class ucTiposRegEnt
         Comun.AbrirUcCL(uctr, dxw.grupodoc, Nothing, dcfg, dcn, 0, dsc, OtrosParametros, Nothing, True)
     End Sub
 
-    Public Overrides Function EstableceDCPrincipal(Optional Background As Boolean = False, Optional FuerzaNuevo As Boolean = False, Optional Refrescar As Boolean = False) As Comun.EstadosAplicacion
+    Public Overrides Function EstableceDCPrincipal(Optional Background As Boolean = False, Optional FuerzaNuevo As Boolean = False, Optional Refrescar As Boolean = False) As tsWPF.Comun.EstadosAplicacion
         Try
             ' All rows are loaded at once, and the grid and DataContext share the same list.
             Dim lstData = bd.tiposregistroentrada.ToList
             gc.ItemsSource = lstData
             DataContext = lstData
-            Return Comun.EstadosAplicacion.Correcto
+            Return tsWPF.Comun.EstadosAplicacion.Correcto
         Catch ex As Exception
             DXMessageBox.Show(ex.Message, "Error")
             ' The error is shown and then rethrown so the caller still sees the failure.

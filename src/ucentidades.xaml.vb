@@ -47,7 +47,7 @@ Public Class ucentidades
         ApCabLin.AbrirUcCL(ef, carta.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
     End Sub
 
-    Public Sub EstableceApLin(ApLin As ApLineas) Implements IApLineas.EstableceApLineas
+    Public Sub EstableceApLin(ApLin As ApLineas) Implements IApLineas.EstableceApLin
         ApLineas = ApLin
     End Sub
 

@@ -1,0 +1,55 @@
+' Stand-in for the outside library DevExpress XtraReports (report engine and designer). The engine is a product of
+' its own and is not rebuilt: a report keeps the layout bytes it is given and its DataSource, and hands them back.
+Imports System.IO
+
+Namespace DevExpress.XtraReports.UI
+
+    Partial Public Class XtraReport
+        Implements IDisposable
+
+        Private layout As Byte()
+
+        Public Property DataSource As Object
+        Public Property DataMember As String
+        Public Property Name As String
+        Public Property DisplayName As String
+
+        ''' <summary>Reads the whole layout from the start of the stream.</summary>
+        Public Sub LoadLayout(stream As Stream)
+            If stream.CanSeek Then stream.Position = 0
+            Using ms As New MemoryStream
+                stream.CopyTo(ms)
+                layout = ms.ToArray()
+            End Using
+        End Sub
+
+        Public Sub LoadLayout(fileName As String)
+            layout = File.ReadAllBytes(fileName)
+        End Sub
+
+        ''' <summary>Writes the layout that was loaded (nothing for a new, empty report).</summary>
+        Public Sub SaveLayout(stream As Stream)
+            If layout IsNot Nothing Then stream.Write(layout, 0, layout.Length)
+        End Sub
+
+        Public Sub SaveLayout(fileName As String)
+            File.WriteAllBytes(fileName, If(layout, New Byte() {}))
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace DevExpress.XtraReports.UserDesigner
+
+    ''' <summary>The report designer controller: keeps the report it is given.</summary>
+    Partial Public Class XRDesignMdiController
+        Public Property Report As DevExpress.XtraReports.UI.XtraReport
+        Public Sub OpenReport(report As DevExpress.XtraReports.UI.XtraReport)
+            Me.Report = report
+        End Sub
+    End Class
+
+End Namespace
