@@ -351,6 +351,8 @@ Namespace tsWPF
         End Property
 
         Public Sub New()
+            ' A ts grid that declares no columns shows those of its rows.
+            AutoGenerateColumns = AutoGenerateColumnsMode.KeepOld
             ContextMenu = New ContextMenu
             AddHandler DataContextChanged, Sub() CargaCAC()
             AddHandler Loaded, Sub()

@@ -1,6 +1,7 @@
 Imports Xunit
-Imports bdBELTERIA
 Imports GestionBELTERIA
+Imports bdBELTERIA
+
 
 ''' <summary>
 ''' Comun.ObtienePermisos on lists already loaded, as Comun.ObtienePlantillas calls it: the user
