@@ -14,12 +14,14 @@ GRANT ALL PRIVILEGES ON gestioncacoa.* TO 'gestioncacoa'@'localhost', 'gestionca
 CREATE TABLE permisos (
   idPermiso int NOT NULL AUTO_INCREMENT,
   CodigoPermiso varchar(255) NULL,
+  idTipo int NULL,
   PRIMARY KEY (idPermiso)
 );
 
 CREATE TABLE gruposusuarios (
   idGrupo int NOT NULL AUTO_INCREMENT,
   Descripcion varchar(255) NULL,
+  idGrupoMenu int NULL,
   PRIMARY KEY (idGrupo)
 );
 
@@ -175,13 +177,16 @@ CREATE TABLE entidades (
   RazonSocial varchar(255) NULL,
   CIF varchar(255) NULL,
   CIFRepresentante varchar(255) NULL,
+  Domicilio varchar(255) NULL,
+  idTipoDomicilio int NULL,
   CodigoPostal varchar(255) NULL,
   Poblacion varchar(255) NULL,
   Provincia varchar(255) NULL,
   Telefono1 varchar(255) NULL,
   Email varchar(255) NULL,
   FechaBaja datetime NULL,
-  PRIMARY KEY (idEntidad)
+  PRIMARY KEY (idEntidad),
+  CONSTRAINT FK_entidades_idTipoDomicilio FOREIGN KEY (idTipoDomicilio) REFERENCES enumeraciones (idEnumeracion) ON DELETE SET NULL
 );
 
 CREATE TABLE componentesentidades (
@@ -391,9 +396,11 @@ CREATE TABLE firmantesregistro (
   idFirmante int NOT NULL AUTO_INCREMENT,
   idPersona int NOT NULL,
   ApellidosNombre varchar(255) NULL,
+  idCuenta int NULL,
   Cargo varchar(255) NULL,
   FechaBaja datetime NULL,
   PRIMARY KEY (idFirmante),
+  CONSTRAINT FK_firmantesregistro_idCuenta FOREIGN KEY (idCuenta) REFERENCES cuentascorreo (idCuenta) ON DELETE SET NULL,
   CONSTRAINT FK_firmantesregistro_idPersona FOREIGN KEY (idPersona) REFERENCES personas (idPersona)
 );
 

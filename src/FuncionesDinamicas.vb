@@ -30,6 +30,7 @@ Public Class FuncionesDinamicas
             Dim t As Type = FindType(Tipo)
             Dim ci = t.GetConstructor(New Type() {})
             Dim o = ci.Invoke(New Object() {})
+            o.dcfg = dcfg : o.dcn = dcn : o.dsc = dsc
             Comun.AbrirAP(o, IDAPP, OtrosParametros)
         End If
     End Sub

@@ -119,6 +119,7 @@ Public Class ucOrgano
     End Sub
 
     Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
+        cbCuentaCorreo.ItemsSource = bd.cuentascorreo.OrderBy(Function(X) X.Codigo).ToList
     End Sub
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
@@ -176,10 +177,10 @@ Public Class ucOrgano
 
     Private Sub deFechaFinalSalida_EditValueChanged(sender As Object, e As EditValueChangedEventArgs) Handles deFechaFinalSalida.EditValueChanged
         ' Changing either date reloads the entry list.
-        ObtieneDataContext(DataContext)
+        ObtieneDataContext(DataContext.idOrgano)
     End Sub
 
     Private Sub deFechaInicioSalida_EditValueChanged(sender As Object, e As EditValueChangedEventArgs) Handles deFechaInicioSalida.EditValueChanged
-        ObtieneDataContext(DataContext)
+        ObtieneDataContext(DataContext.idOrgano)
     End Sub
 End Class

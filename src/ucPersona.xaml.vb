@@ -132,6 +132,10 @@ Public Class ucPersona
 
     Private Sub apCL_ImprimirPlantilla(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idPlantilla As Integer) Handles apCL.ImprimirPlantilla
         Dim lst As New List(Of bdBELTERIA.personas) From {apCL.DataContext}
+        Dim xt As New DevExpress.XtraReports.UI.XtraReport
+        xt.LoadLayout(New IO.MemoryStream(bd.plantillas.First(Function(x) x.idPlantilla = idPlantilla).ficheros.Fichero))
+        xt.DataSource = lst
+        DevExpress.Xpf.Printing.PrintHelper.ShowPrintPreview(Me, xt)
     End Sub
 
     Private Sub apCL_DespuesGuardar(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, Cancelar As Boolean) Handles apCL.DespuesGuardar
@@ -212,6 +216,7 @@ Public Class ucPersona
             If Not apCL.DataContext Is Nothing Then
                 Dim personas As bdBELTERIA.personas = apCL.DataContext
                 If personas.AccesoAlPrograma = True Then
+                    If personas.usuarios Is Nothing Then personas.usuarios = New bdBELTERIA.usuarios
                     lgDatosUsuarios.DataContext = personas.usuarios
                 Else
                     lgDatosUsuarios.DataContext = Nothing

@@ -119,8 +119,8 @@ Public Class ucPlantillas
 
         ' Cuando se añade fila a la Grid, le pone algunos valores por defecto
 
-        gc.SetCellValue(e.RowHandle, "OCULTO", False)
-        gc.SetCellValue(e.RowHandle, "TIPOLISTADO", False)
+        gc.SetCellValue(e.RowHandle, "Oculta", False)
+        gc.SetCellValue(e.RowHandle, "TipoListado", False)
 
     End Sub
 
@@ -160,6 +160,8 @@ Public Class ucPlantillas
             ' cargamos la plantilla ( si no se crea desde fuera )
             If ov.idPlantilla > 0 Then
                 bd = bdBELTERIA.Utilidades.NuevaConexion(False, False, "", Nothing)
+                ' The grid's rows are reloaded into the new context, which later edits and deletes save.
+                ObtieneDataContext(Nothing)
                 ov = bd.plantillas.First(Function(X) X.idPlantilla = ov.idPlantilla)
             End If
             ' Guardar writes into PlantillaActual when the editor calls back, so it must be set

@@ -182,6 +182,7 @@ Public Class ucRegistrosSalida
 
             End Try
         End While
+        If BuscarEnContenidoPDF And TextoBusqueda <> "" Then Return iqRegistrosSalida.ToList.Union(iqRegistrosSalidaIds.ToList).ToList
         If Not iqRegistrosSalida Is Nothing Then Return iqRegistrosSalida.ToList
         Return Nothing
     End Function
@@ -221,7 +222,7 @@ Public Class ucRegistrosSalida
             Else
                 ' The splash is only shown when it is not already showing.
                 If Not DevExpress.Xpf.Core.DXSplashScreen.IsActive Then DevExpress.Xpf.Core.DXSplashScreen.Show(Of SplashScreenJalberen)(WindowStartupLocation.CenterScreen)
-                DevExpress.Xpf.Core.DXSplashScreen.SetState("Buscando Registros Entrada ...")
+                DevExpress.Xpf.Core.DXSplashScreen.SetState("Buscando Registros Salida ...")
                 rsal = ObtieneRegistrosSalida(s, fi, ff, BuscarEnContenidoPDF, Background)
             End If
             gc.ItemsSource = rsal

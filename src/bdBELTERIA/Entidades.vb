@@ -13,6 +13,12 @@ Partial Public Class registroentrada
             OnPropertyChanged("idOrgano_Nulable")
         End Set
     End Property
+
+    ' The type picker sets idOrgano; the organ combo shows idOrgano_Nulable.
+    Protected Overrides Sub OnPropertyChanged(p As String)
+        MyBase.OnPropertyChanged(p)
+        If p = "idOrgano" Then MyBase.OnPropertyChanged("idOrgano_Nulable")
+    End Sub
 End Class
 
 Partial Public Class registrosalida
@@ -27,6 +33,12 @@ Partial Public Class registrosalida
             OnPropertyChanged("idOrgano_Nulable")
         End Set
     End Property
+
+    ' The type picker sets idOrgano; the organ combo shows idOrgano_Nulable.
+    Protected Overrides Sub OnPropertyChanged(p As String)
+        MyBase.OnPropertyChanged(p)
+        If p = "idOrgano" Then MyBase.OnPropertyChanged("idOrgano_Nulable")
+    End Sub
 End Class
 
 Partial Public Class correos
@@ -70,70 +82,4 @@ Partial Public Class logs
         bd.SaveChanges()
         Return l.idLog
     End Function
-End Class
-
-' Names some grids and combos show in place of the column they stand for.
-
-Partial Public Class gruposusuarios
-    Public ReadOnly Property Nombre As String
-        Get
-            Return Descripcion
-        End Get
-    End Property
-End Class
-
-Partial Public Class organos
-    Public ReadOnly Property Descripcion As String
-        Get
-            Return Nombre
-        End Get
-    End Property
-End Class
-
-Partial Public Class entidades
-    Public ReadOnly Property Nombre As String
-        Get
-            Return RazonSocial
-        End Get
-    End Property
-End Class
-
-Partial Public Class enumeraciones
-    Public ReadOnly Property Valor As String
-        Get
-            Return ValorAlfabetico1
-        End Get
-    End Property
-End Class
-
-Namespace Seguridad
-    Partial Public Class permisos
-        Public ReadOnly Property CodigoFK As String
-            Get
-                Return CodigoPermiso
-            End Get
-        End Property
-    End Class
-End Namespace
-
-Partial Public Class plantillas
-    <XmlIgnore>
-    Public Property Oculto As Boolean
-        Get
-            Return Oculta
-        End Get
-        Set(value As Boolean)
-            Oculta = value
-        End Set
-    End Property
-
-    <XmlIgnore>
-    Public Property idPermisoFK As Integer?
-        Get
-            Return idPermiso
-        End Get
-        Set(value As Integer?)
-            idPermiso = value
-        End Set
-    End Property
 End Class

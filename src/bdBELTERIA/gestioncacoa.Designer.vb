@@ -1787,6 +1787,28 @@ Partial Public Class entidades
     Private _CIFRepresentante As String
 
     <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    Public Property Domicilio As String
+        Get
+            Return _Domicilio
+        End Get
+        Set(value As String)
+            ReportPropertyChanging("Domicilio") : _Domicilio = value : ReportPropertyChanged("Domicilio")
+        End Set
+    End Property
+    Private _Domicilio As String
+
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    Public Property idTipoDomicilio As Integer?
+        Get
+            Return _idTipoDomicilio
+        End Get
+        Set(value As Integer?)
+            ReportPropertyChanging("idTipoDomicilio") : _idTipoDomicilio = value : ReportPropertyChanged("idTipoDomicilio")
+        End Set
+    End Property
+    Private _idTipoDomicilio As Integer?
+
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
     Public Property CodigoPostal As String
         Get
             Return _CodigoPostal
@@ -2147,6 +2169,17 @@ Partial Public Class firmantesregistro
     Private _ApellidosNombre As String
 
     <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    Public Property idCuenta As Integer?
+        Get
+            Return _idCuenta
+        End Get
+        Set(value As Integer?)
+            ReportPropertyChanging("idCuenta") : _idCuenta = value : ReportPropertyChanged("idCuenta")
+        End Set
+    End Property
+    Private _idCuenta As Integer?
+
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
     Public Property Cargo As String
         Get
             Return _Cargo
@@ -2303,6 +2336,17 @@ Partial Public Class gruposusuarios
         End Set
     End Property
     Private _Descripcion As String
+
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    Public Property idGrupoMenu As Integer?
+        Get
+            Return _idGrupoMenu
+        End Get
+        Set(value As Integer?)
+            ReportPropertyChanging("idGrupoMenu") : _idGrupoMenu = value : ReportPropertyChanged("idGrupoMenu")
+        End Set
+    End Property
+    Private _idGrupoMenu As Integer?
 
     <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_usuarios_idGrupo", "usuarios")>
     Public Property usuarios As EntityCollection(Of usuarios)
@@ -2660,6 +2704,17 @@ Namespace Seguridad
             End Set
         End Property
         Private _CodigoPermiso As String
+
+        <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+        Public Property idTipo As Integer?
+            Get
+                Return _idTipo
+            End Get
+            Set(value As Integer?)
+                ReportPropertyChanging("idTipo") : _idTipo = value : ReportPropertyChanged("idTipo")
+            End Set
+        End Property
+        Private _idTipo As Integer?
 
         <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesgrupos_idPermiso", "autorizacionesgrupos")>
         Public Property autorizacionesgrupos As EntityCollection(Of autorizacionesgrupos)

@@ -53,3 +53,17 @@ Namespace DevExpress.XtraReports.UserDesigner
     End Class
 
 End Namespace
+
+Namespace DevExpress.Xpf.Printing
+
+    ''' <summary>The document preview: a window listing the rows the report was given (the layout engine is not rebuilt).</summary>
+    Public NotInheritable Class PrintHelper
+        Public Shared Function ShowPrintPreview(owner As System.Windows.FrameworkElement, report As DevExpress.XtraReports.UI.XtraReport) As System.Windows.Window
+            Dim w As New System.Windows.Window With {.Title = If(report.DisplayName, "Vista previa"), .Owner = System.Windows.Window.GetWindow(owner),
+                .Content = New System.Windows.Controls.DataGrid With {.ItemsSource = TryCast(report.DataSource, IEnumerable), .IsReadOnly = True}}
+            w.Show()
+            Return w
+        End Function
+    End Class
+
+End Namespace

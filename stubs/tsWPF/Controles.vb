@@ -357,6 +357,7 @@ Namespace tsWPF
             AddHandler DataContextChanged, Sub() CargaCAC()
             AddHandler Loaded, Sub()
                                    If _navegacion.HasValue Then NavigationStyle = _navegacion.Value
+                                   If _mantenimiento AndAlso View IsNot Nothing Then View.AllowEditing = True ' a maintenance grid edits its rows
                                    CargaCAC()
                                End Sub
             AddHandler PreviewKeyDown, Sub(s, e)
