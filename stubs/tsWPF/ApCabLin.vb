@@ -317,11 +317,7 @@ Namespace tsWPF
 
         ''' <summary>An error the screen did not handle: to the ErrorNoControlado callback, and shown.</summary>
         Private Sub Falla(ex As Exception)
-            Try
-                If FuncionError IsNot Nothing Then FuncionError(Me, ex)
-            Catch
-            End Try
-            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
+            Sesion.Falla(FuncionError, Me, ex)
         End Sub
     End Class
 

@@ -68,6 +68,15 @@ Namespace tsWPF
         Public dcn As tsl5.Datos.DatosConexionCliente
         Public dsc As tsl5.Datos.DatosSesionCliente
 
+        ''' <summary>Hands an error to the host's ErrorNoControlado callback, then shows it.</summary>
+        Sub Falla(FuncionError As [Delegate], host As Object, ex As Exception)
+            Try
+                FuncionError?.DynamicInvoke(host, ex)
+            Catch
+            End Try
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
+        End Sub
+
         Sub Recuerda(cfg As tsl5.Datos.DatosConfiguracionCliente, cn As tsl5.Datos.DatosConexionCliente, sc As tsl5.Datos.DatosSesionCliente)
             If cfg IsNot Nothing Then dcfg = cfg
             If cn IsNot Nothing Then dcn = cn

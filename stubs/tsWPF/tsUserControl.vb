@@ -87,10 +87,6 @@ Namespace tsWPF
                                          End Sub
         End Sub
 
-        ''' <summary>The designer call of a subclass without XAML: nothing to load (a XAML subclass has its own).</summary>
-        Protected Overridable Sub InitializeComponent()
-        End Sub
-
         ' What the subclass gives.
         Public Overridable ReadOnly Property idRegistroAplicacionActual As String
             Get
@@ -206,12 +202,9 @@ Namespace tsWPF
             End Try
         End Sub
 
+        ''' <summary>An error the screen did not handle: to the ErrorNoControlado callback, and shown.</summary>
         Private Sub Falla(ex As Exception)
-            Try
-                If FuncionError IsNot Nothing Then FuncionError(Me, ex)
-            Catch
-            End Try
-            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
+            Sesion.Falla(FuncionError, Me, ex)
         End Sub
     End Class
 
