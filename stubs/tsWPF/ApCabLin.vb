@@ -308,11 +308,7 @@ Namespace tsWPF
         End Sub
 
         Private Sub Protege(a As Action)
-            Try
-                a()
-            Catch ex As Exception
-                Falla(ex)
-            End Try
+            Sesion.Protege(a, FuncionError, Me)
         End Sub
 
         ''' <summary>An error the screen did not handle: to the ErrorNoControlado callback, and shown.</summary>

@@ -68,6 +68,15 @@ Namespace tsWPF
         Public dcn As tsl5.Datos.DatosConexionCliente
         Public dsc As tsl5.Datos.DatosSesionCliente
 
+        ''' <summary>Runs a step of a host; an error goes to Falla.</summary>
+        Sub Protege(a As Action, FuncionError As [Delegate], host As Object)
+            Try
+                a()
+            Catch ex As Exception
+                Falla(FuncionError, host, ex)
+            End Try
+        End Sub
+
         ''' <summary>Hands an error to the host's ErrorNoControlado callback, then shows it.</summary>
         Sub Falla(FuncionError As [Delegate], host As Object, ex As Exception)
             Try
