@@ -167,8 +167,12 @@ Namespace DevExpress.Xpf.Core
             Return t
         End Function
 
-        Function Enlace(ruta As String, origen As Object, Optional modo As BindingMode = BindingMode.TwoWay) As Binding
-            Return New Binding(ruta) With {.Source = origen, .Mode = modo}
+        ''' <summary>True when the last property of a dotted path has no setter.</summary>
+        Function SoloLectura(t As Type, ruta As String) As Boolean
+            If t Is Nothing OrElse String.IsNullOrEmpty(ruta) Then Return False
+            Dim padre = If(ruta.Contains("."), TipoRuta(t, ruta.Substring(0, ruta.LastIndexOf("."c))), t)
+            Dim p = If(padre Is Nothing, Nothing, Propiedad(padre, ruta.Substring(ruta.LastIndexOf("."c) + 1)))
+            Return p IsNot Nothing AndAlso Not p.CanWrite
         End Function
     End Module
 

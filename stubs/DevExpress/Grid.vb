@@ -462,7 +462,7 @@ Namespace DevExpress.Xpf.Grid
         Private Function TipoElemento() As Type
             Dim src = Rejilla.ItemsSource
             If src Is Nothing Then Return Nothing
-            For Each i In src.GetType().GetInterfaces()
+            For Each i In ItemsSource.GetType().GetInterfaces().Concat(src.GetType().GetInterfaces())
                 If i.IsGenericType AndAlso i.GetGenericTypeDefinition() Is GetType(IEnumerable(Of )) AndAlso i.GetGenericArguments()(0) IsNot GetType(Object) Then Return i.GetGenericArguments()(0)
             Next
             Dim primero = src.Cast(Of Object)().FirstOrDefault()
@@ -499,6 +499,7 @@ Namespace DevExpress.Xpf.Grid
                 c.Owner = Me
                 If Not c.Visible Then Continue For
                 Dim dc = c.CrearColumna(TipoRuta(t, c.FieldName), Tabla IsNot Nothing AndAlso Tabla.AutoWidth)
+                If SoloLectura(t, c.FieldName) Then dc.IsReadOnly = True
                 mapa(dc) = c
                 Rejilla.Columns.Add(dc)
             Next
@@ -641,6 +642,7 @@ Namespace DevExpress.Xpf.Grid
         End Sub
 
         Friend Sub NotificarCambioCelda(item As Object, col As GridColumn)
+            If item Is CollectionView.NewItemPlaceholder Then Return
             If Tabla IsNot Nothing Then Tabla.OnCellValueChanged(New CellValueChangedEventArgs(col, item, RowHandleDe(item), LeerValor(item, col.FieldName)))
         End Sub
 

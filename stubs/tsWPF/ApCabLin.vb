@@ -104,6 +104,7 @@ Namespace tsWPF
                 uc.EstableceApCabLin(Me)
                 ctx = uc.ObtieneContexto(dcn)
                 Permisos = If(uc.ObtienePermisos(), New Permisos)
+                If Sesion.SinConsulta(Permisos, GrupoDocumentos, DocPanel) Then Return
                 Carga(Valor, False, True)
                 Sesion.AlCargar(uc, Sub() Protege(Sub()
                                                       Engancha()
@@ -124,7 +125,9 @@ Namespace tsWPF
                 Try
                     ValorCampoIndice = Valor
                     _Estado = If(Valor Is Nothing, EstadosCablin.Nuevo, EstadosCablin.Edicion)
-                    Dim dc = uc.ObtieneDataContext(Valor, BackGround)
+                    Dim dc = uc.ObtieneDataContext(Valor, BackGround), ose As ObjectStateEntry = Nothing
+                    ' A record the context already holds unchanged (loaded without a key) is edited, not new.
+                    If Valor Is Nothing AndAlso dc IsNot Nothing AndAlso ctx.ObjectStateManager.TryGetObjectStateEntry(dc, ose) AndAlso ose.State = EntityState.Unchanged Then _Estado = EstadosCablin.Edicion
                     If dc Is Nothing AndAlso BackGround Then
                         Sesion.CierraPestaña(GrupoDocumentos, DocPanel)
                         Return
@@ -176,12 +179,19 @@ Namespace tsWPF
             Carga(ValorCampoIndice, BackGround, True)
         End Sub
 
-        ''' <summary>Reloads the record (its stored values) and, unless SinAuxiliares, the auxiliary data.</summary>
+        ''' <summary>
+        ''' Reloads the record (its stored values; a new one in a fresh context, as Nuevo does) and, unless
+        ''' SinAuxiliares, the auxiliary data.
+        ''' </summary>
         Public Sub RefrescaUC(Optional BackGround As Boolean = False, Optional SinAuxiliares As Boolean = False)
             Protege(Sub()
                         Dim ose As ObjectStateEntry = Nothing
-                        If DataContext IsNot Nothing AndAlso ctx IsNot Nothing AndAlso ctx.ObjectStateManager.TryGetObjectStateEntry(DataContext, ose) AndAlso ose.State <> EntityState.Added Then ctx.Refresh(RefreshMode.StoreWins, DataContext)
-                        Carga(ValorCampoIndice, BackGround, Not SinAuxiliares)
+                        If _Estado = EstadosCablin.Nuevo Then
+                            ctx = uc.ObtieneContexto(dcn)
+                        ElseIf DataContext IsNot Nothing AndAlso ctx IsNot Nothing AndAlso ctx.ObjectStateManager.TryGetObjectStateEntry(DataContext, ose) AndAlso ose.State <> EntityState.Added Then
+                            ctx.Refresh(RefreshMode.StoreWins, DataContext)
+                        End If
+                        Carga(ValorCampoIndice, BackGround, Not SinAuxiliares OrElse _Estado = EstadosCablin.Nuevo)
                     End Sub)
         End Sub
 

@@ -63,6 +63,7 @@ Namespace tsWPF
                 uc.EstableceApLin(Me)
                 ctx = uc.ObtieneContexto(dcn)
                 Permisos = If(uc.ObtienePermisos(), New Permisos)
+                If Sesion.SinConsulta(Permisos, Grupo, DocPanel) Then Return
                 With ContenedorL
                     .btNuevo.IsEnabled = Permisos.Nuevos
                     .btGuardar.IsEnabled = Permisos.Modificar

@@ -137,6 +137,14 @@ Namespace tsWPF
             Return p
         End Function
 
+        ''' <summary>True, after a message and with the tab closed, when the permissions grant no consulting.</summary>
+        Function SinConsulta(p As Permisos, Grupo As DocumentGroup, Panel As DocumentPanel) As Boolean
+            If p.Consultar Then Return False
+            DevExpress.Xpf.Core.DXMessageBox.Show("No tiene permiso para consultar " & Panel.Caption & ".", "Permisos")
+            CierraPestaña(Grupo, Panel)
+            Return True
+        End Function
+
         Sub CierraPestaña(Grupo As DocumentGroup, p As DocumentPanel)
             If Grupo IsNot Nothing AndAlso p IsNot Nothing AndAlso Grupo.Items.Contains(p) Then Grupo.Items.Remove(p)
         End Sub
@@ -250,6 +258,8 @@ Namespace tsWPF
                               Try
                                   Dim ctx = Contexto()
                                   If ctx Is Nothing Then Return
+                                  ' A context of its own (same type, same connection): saving a layout commits nothing of the screen.
+                                  ctx = CType(Activator.CreateInstance(ctx.GetType, ctx.Connection), ObjectContext)
                                   Dim r = FuncionDiseño(ctx, op, codigo, desc, todos, If(op = OperacionDiseñoEnum.GRABAR OrElse op = OperacionDiseñoEnum.GRABARCOMO, Diseño(g), Nothing))
                                   If r IsNot Nothing AndAlso (op = OperacionDiseñoEnum.DESERIALIZAGRID OrElse op = OperacionDiseñoEnum.RECUPERAR) Then g.RestoreLayoutFromStream(New MemoryStream(r))
                               Catch ex As Exception

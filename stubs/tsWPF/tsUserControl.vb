@@ -133,6 +133,7 @@ Namespace tsWPF
                 docpanel = Sesion.NuevaPestaña(DocumentGroup, Nothing, DescripcionRegistro, ContenedorAplicacion, Me, Me)
                 bd = ObtieneBD()
                 Dim p = If(ObtienePermisos(), New Permisos)
+                If Sesion.SinConsulta(p, DocumentGroup, docpanel) Then Return
                 With ContenedorAplicacion
                     .btNuevo.IsEnabled = p.Nuevos
                     .btGuardar.IsEnabled = p.Modificar
