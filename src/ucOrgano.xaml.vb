@@ -177,10 +177,10 @@ Public Class ucOrgano
 
     Private Sub deFechaFinalSalida_EditValueChanged(sender As Object, e As EditValueChangedEventArgs) Handles deFechaFinalSalida.EditValueChanged
         ' Changing either date reloads the entry list.
-        ObtieneDataContext(DataContext.idOrgano)
+        EstableceRS(DataContext)
     End Sub
 
     Private Sub deFechaInicioSalida_EditValueChanged(sender As Object, e As EditValueChangedEventArgs) Handles deFechaInicioSalida.EditValueChanged
-        ObtieneDataContext(DataContext.idOrgano)
+        EstableceRS(DataContext)
     End Sub
 End Class

@@ -71,6 +71,7 @@ Public Class ucPersona
     Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
         cbGrupo.ItemsSource = (From x In bd.gruposusuarios).ToList
         cbOrgano.ItemsSource = (From x In bd.organos Where x.FechaBaja = Nothing).ToList
+        apCL.ContenedorCL.cbPlantillas.ItemsSource = Comun.ObtienePlantillas(bd, {"GRUPLA.XHTML"})
         Dim permisos = Comun.ObtienePermisos(bd, "AP.ADMINISTRADORES", Utilidades.idusuario)
         If permisos.Otros Then
             Dim lst As New List(Of Accion) From {New Accion With {.idAccion = 1, .Descripcion = "IMPORTAR CERTIFICADO"}}
@@ -219,6 +220,10 @@ Public Class ucPersona
                     If personas.usuarios Is Nothing Then personas.usuarios = New bdBELTERIA.usuarios
                     lgDatosUsuarios.DataContext = personas.usuarios
                 Else
+                    ' The login goes with the access: a saved one is deleted on saving, one just added is dropped.
+                    Dim u = personas.usuarios
+                    personas.usuarios = Nothing
+                    If u IsNot Nothing AndAlso u.EntityState = EntityState.Added Then bd.Detach(u)
                     lgDatosUsuarios.DataContext = Nothing
                 End If
                 lgDatosUsuarios.IsEnabled = personas.AccesoAlPrograma
