@@ -12,10 +12,6 @@ Namespace DevExpress.Xpf.Bars
 
     Partial Public Class ItemClickEventArgs
         Inherits RoutedEventArgs
-        Public Sub New(item As BarItem)
-            Me.Item = item
-        End Sub
-        Public ReadOnly Property Item As BarItem
     End Class
 
     Public Delegate Sub ItemClickEventHandler(sender As Object, e As ItemClickEventArgs)
@@ -26,7 +22,6 @@ Namespace DevExpress.Xpf.Bars
         Implements IAnfitrion
 
         Private Shared ReadOnly plantillaItem As ControlTemplate = Plantilla(GetType(BarItem))
-        Public Shared ReadOnly GlyphProperty As DependencyProperty = DependencyProperty.Register("Glyph", GetType(ImageSource), GetType(BarItem))
 
         Public Event ItemClick As ItemClickEventHandler
 
@@ -46,24 +41,6 @@ Namespace DevExpress.Xpf.Bars
             End Get
         End Property
 
-        Public Property Glyph As ImageSource
-            Get
-                Return CType(GetValue(GlyphProperty), ImageSource)
-            End Get
-            Set(value As ImageSource)
-                SetValue(GlyphProperty, value)
-            End Set
-        End Property
-
-        Public Property Hint As Object
-            Get
-                Return ToolTip
-            End Get
-            Set(value As Object)
-                ToolTip = value
-            End Set
-        End Property
-
         Public Shadows Property IsVisible As Boolean
             Get
                 Return Visibility = Visibility.Visible
@@ -73,12 +50,8 @@ Namespace DevExpress.Xpf.Bars
             End Set
         End Property
 
-        Public Sub PerformClick()
-            If IsEnabled Then OnItemClick()
-        End Sub
-
         Protected Overridable Sub OnItemClick()
-            RaiseEvent ItemClick(Me, New ItemClickEventArgs(Me))
+            RaiseEvent ItemClick(Me, New ItemClickEventArgs)
         End Sub
 
         Protected Function Titulo() As ContentPresenter
@@ -92,12 +65,7 @@ Namespace DevExpress.Xpf.Bars
         Inherits BarItem
 
         Public Sub New()
-            Dim img As New Image With {.Width = 16, .Height = 16, .Margin = New Thickness(0, 0, 3, 0)}
-            img.SetBinding(Image.SourceProperty, New Binding("Glyph") With {.Source = Me})
-            Dim sp As New StackPanel With {.Orientation = Orientation.Horizontal}
-            sp.Children.Add(img)
-            sp.Children.Add(Titulo())
-            Dim b As New Button With {.Content = sp, .Focusable = False, .Padding = New Thickness(4, 2, 4, 2)}
+            Dim b As New Button With {.Content = Titulo(), .Focusable = False, .Padding = New Thickness(4, 2, 4, 2)}
             AddHandler b.Click, Sub() OnItemClick()
             Raiz = b
         End Sub
@@ -110,7 +78,7 @@ Namespace DevExpress.Xpf.Bars
         End Sub
     End Class
 
-    ''' <summary>A bar item with an editor described by EditSettings (a list, a check box, a date or a text) bound to EditValue.</summary>
+    ''' <summary>A bar item with an editor described by EditSettings (a list or a text) bound to EditValue.</summary>
     Partial Public Class BarEditItem
         Inherits BarItem
 
@@ -118,9 +86,7 @@ Namespace DevExpress.Xpf.Bars
         Private _settings As BaseEditSettings
 
         Public Shared ReadOnly EditValueProperty As DependencyProperty = DependencyProperty.Register("EditValue", GetType(Object), GetType(BarEditItem),
-            New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) CType(d, BarEditItem).OnEditValueChanged()))
-
-        Public Event EditValueChanged As RoutedEventHandler
+            New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
 
         Public Sub New()
             Raiz = panel
@@ -148,10 +114,6 @@ Namespace DevExpress.Xpf.Bars
             End Set
         End Property
 
-        Private Sub OnEditValueChanged()
-            RaiseEvent EditValueChanged(Me, New RoutedEventArgs())
-        End Sub
-
         Private Sub Construir()
             panel.Children.Clear()
             panel.Children.Add(Titulo())
@@ -163,18 +125,12 @@ Namespace DevExpress.Xpf.Bars
                 lista.SetBinding(ItemsControl.ItemsSourceProperty, New Binding("ItemsSource") With {.Source = cb})
                 lista.SetBinding(If(String.IsNullOrEmpty(cb.ValueMember), Selector.SelectedItemProperty, Selector.SelectedValueProperty), valor)
                 editor = lista
-            ElseIf TypeOf _settings Is CheckEditSettings Then
-                editor = New CheckBox With {.VerticalAlignment = VerticalAlignment.Center}
-                editor.SetBinding(ToggleButton.IsCheckedProperty, valor)
-            ElseIf TypeOf _settings Is DateEditSettings Then
-                editor = New DatePicker
-                editor.SetBinding(DatePicker.SelectedDateProperty, valor)
             Else
                 editor = New TextBox
                 editor.SetBinding(TextBox.TextProperty, valor)
             End If
             editor.Margin = New Thickness(3, 0, 0, 0)
-            If Not TypeOf editor Is CheckBox Then editor.Width = EditWidth
+            editor.Width = EditWidth
             panel.Children.Add(editor)
         End Sub
     End Class

@@ -16,27 +16,7 @@ Namespace DevExpress.Xpf.Docking
         ImmediatelyRemove
     End Enum
 
-    Partial Public Class ItemCancelEventArgs
-        Inherits RoutedEventArgs
-        Public Sub New(item As BaseLayoutItem)
-            Me.Item = item
-        End Sub
-        Public ReadOnly Property Item As BaseLayoutItem
-        Public Property Cancel As Boolean
-    End Class
-
-    Partial Public Class DockItemClosedEventArgs
-        Inherits RoutedEventArgs
-        Public Sub New(item As BaseLayoutItem)
-            Me.Item = item
-        End Sub
-        Public ReadOnly Property Item As BaseLayoutItem
-    End Class
-
-    Public Delegate Sub DockItemCancelEventHandler(sender As Object, e As ItemCancelEventArgs)
-    Public Delegate Sub DockItemClosedEventHandler(sender As Object, e As DockItemClosedEventArgs)
-
-    ''' <summary>Base of panels and groups: Caption, closing options and the size it takes in its group.</summary>
+    ''' <summary>Base of panels and groups: Caption and closing option.</summary>
     Partial Public Class BaseLayoutItem
         Inherits ContentControl
 
@@ -54,20 +34,13 @@ Namespace DevExpress.Xpf.Docking
         End Property
 
         Public Property ClosingBehavior As ClosingBehavior
-        Public Property AllowClose As Boolean = True
-        Public Property ItemWidth As GridLength = New GridLength(1, GridUnitType.Star)
-        Public Property ItemHeight As GridLength = New GridLength(1, GridUnitType.Star)
-    End Class
-
-    Partial Public Class LayoutPanel
-        Inherits BaseLayoutItem
     End Class
 
     Partial Public Class DocumentPanel
-        Inherits LayoutPanel
+        Inherits BaseLayoutItem
     End Class
 
-    ''' <summary>A group of layout items placed side by side (Orientation), each sized by ItemWidth/ItemHeight.</summary>
+    ''' <summary>A group of layout items placed side by side (Orientation), sharing its room equally.</summary>
     <ContentProperty("Items")>
     Partial Public Class LayoutGroup
         Inherits BaseLayoutItem
@@ -101,10 +74,10 @@ Namespace DevExpress.Xpf.Docking
                 Dim p = TryCast(VisualTreeHelper.GetParent(i), System.Windows.Controls.Grid)
                 If p IsNot Nothing Then p.Children.Remove(i)
                 If Orientation = Orientation.Horizontal Then
-                    g.ColumnDefinitions.Add(New ColumnDefinition With {.Width = i.ItemWidth})
+                    g.ColumnDefinitions.Add(New ColumnDefinition)
                     System.Windows.Controls.Grid.SetColumn(i, g.ColumnDefinitions.Count - 1)
                 Else
-                    g.RowDefinitions.Add(New RowDefinition With {.Height = i.ItemHeight})
+                    g.RowDefinitions.Add(New RowDefinition)
                     System.Windows.Controls.Grid.SetRow(i, g.RowDefinitions.Count - 1)
                 End If
                 g.Children.Add(i)
@@ -128,12 +101,6 @@ Namespace DevExpress.Xpf.Docking
             Content = pestañas
         End Sub
 
-        Public ReadOnly Property SelectedItem As BaseLayoutItem
-            Get
-                Return mapa.FirstOrDefault(Function(p) p.Value Is pestañas.SelectedItem).Key
-            End Get
-        End Property
-
         Protected Overrides Sub OnItemsChanged(e As NotifyCollectionChangedEventArgs)
             For Each par In mapa.Where(Function(p) Not Items.Contains(p.Key)).ToList()
                 par.Value.Content = Nothing
@@ -143,9 +110,9 @@ Namespace DevExpress.Xpf.Docking
             For Each i In Items.Where(Function(x) Not mapa.ContainsKey(x)).ToList()
                 Dim titulo As New TextBlock With {.VerticalAlignment = VerticalAlignment.Center}
                 titulo.SetBinding(TextBlock.TextProperty, New Binding("Caption") With {.Source = i})
-                Dim btCerrar As New Button With {.Content = "×", .Margin = New Thickness(6, 0, 0, 0), .Padding = New Thickness(3, 0, 3, 0), .Focusable = False, .Visibility = If(i.AllowClose, Visibility.Visible, Visibility.Collapsed)}
+                Dim btCerrar As New Button With {.Content = "×", .Margin = New Thickness(6, 0, 0, 0), .Padding = New Thickness(3, 0, 3, 0), .Focusable = False}
                 Dim panel = i
-                AddHandler btCerrar.Click, Sub() Cerrar(panel)
+                AddHandler btCerrar.Click, Sub() Items.Remove(panel)
                 Dim cabecera As New StackPanel With {.Orientation = Orientation.Horizontal}
                 cabecera.Children.Add(titulo)
                 cabecera.Children.Add(btCerrar)
@@ -156,25 +123,15 @@ Namespace DevExpress.Xpf.Docking
             Next
         End Sub
 
-        Private Sub Cerrar(panel As BaseLayoutItem)
-            Dim d As DependencyObject = Me
-            While d IsNot Nothing AndAlso Not TypeOf d Is DockLayoutManager
-                d = If(VisualTreeHelper.GetParent(d), LogicalTreeHelper.GetParent(d))
-            End While
-            If d Is Nothing Then Items.Remove(panel) Else CType(d, DockLayoutManager).DockController.Close(panel)
-        End Sub
-
         Friend Overrides Sub Mostrar(item As BaseLayoutItem)
             Dim t As TabItem = Nothing
             If mapa.TryGetValue(item, t) Then pestañas.SelectedItem = t
         End Sub
     End Class
 
-    ''' <summary>Activates and closes the items of a DockLayoutManager.</summary>
+    ''' <summary>Activates the items of a DockLayoutManager.</summary>
     Partial Public Class DockController
-        Private ReadOnly manager As DockLayoutManager
         Public Sub New(manager As DockLayoutManager)
-            Me.manager = manager
         End Sub
 
         Public Sub Activate(item As BaseLayoutItem)
@@ -182,15 +139,6 @@ Namespace DevExpress.Xpf.Docking
             If item.Grupo IsNot Nothing Then item.Grupo.Mostrar(item)
             item.Focus()
         End Sub
-
-        Public Function Close(item As BaseLayoutItem) As Boolean
-            Dim a As New ItemCancelEventArgs(item)
-            manager.OnDockItemClosing(a)
-            If a.Cancel Then Return False
-            If item.Grupo IsNot Nothing Then item.Grupo.Items.Remove(item)
-            manager.OnDockItemClosed(New DockItemClosedEventArgs(item))
-            Return True
-        End Function
     End Class
 
     ''' <summary>The docking root: shows LayoutRoot and owns the DockController.</summary>
@@ -213,17 +161,6 @@ Namespace DevExpress.Xpf.Docking
                 Content = value
             End Set
         End Property
-
-        Public Event DockItemClosing As DockItemCancelEventHandler
-        Public Event DockItemClosed As DockItemClosedEventHandler
-
-        Protected Friend Overridable Sub OnDockItemClosing(e As ItemCancelEventArgs)
-            RaiseEvent DockItemClosing(Me, e)
-        End Sub
-
-        Protected Friend Overridable Sub OnDockItemClosed(e As DockItemClosedEventArgs)
-            RaiseEvent DockItemClosed(Me, e)
-        End Sub
     End Class
 
 End Namespace

@@ -17,12 +17,6 @@ Namespace DevExpress.Xpf.Editors
 
     Partial Public Class EditValueChangedEventArgs
         Inherits RoutedEventArgs
-        Public Sub New(oldValue As Object, newValue As Object)
-            Me.OldValue = oldValue
-            Me.NewValue = newValue
-        End Sub
-        Public ReadOnly Property OldValue As Object
-        Public ReadOnly Property NewValue As Object
     End Class
 
     Public Delegate Sub EditValueChangedEventHandler(sender As Object, e As EditValueChangedEventArgs)
@@ -154,7 +148,7 @@ Namespace DevExpress.Xpf.Editors
                     _sincronizando = False
                 End Try
             End If
-            RaiseEvent EditValueChanged(Me, New EditValueChangedEventArgs(oldValue, newValue))
+            RaiseEvent EditValueChanged(Me, New EditValueChangedEventArgs)
         End Sub
 
         ''' <summary>Shows a new EditValue in the WPF element.</summary>
@@ -338,16 +332,6 @@ Namespace DevExpress.Xpf.Editors
         End Sub
 
         Public ReadOnly Property Buttons As New ObservableCollection(Of ButtonInfo)
-        Public Property AllowDefaultButton As Boolean = True
-
-        Public Property IsTextEditable As Boolean
-            Get
-                Return Not Caja.IsReadOnly
-            End Get
-            Set(value As Boolean)
-                Caja.IsReadOnly = Not value
-            End Set
-        End Property
     End Class
 
     ''' <summary>A button of a ButtonEdit or of ButtonEditSettings; Click is raised when it is pressed.</summary>
@@ -355,25 +339,16 @@ Namespace DevExpress.Xpf.Editors
         Inherits FrameworkContentElement
 
         Public Property GlyphKind As GlyphKind = GlyphKind.Regular
-        Public Property Glyph As Object
         Public Property Content As Object
         Public Property Command As ICommand
-        Public Property CommandParameter As Object
         Public Event Click As RoutedEventHandler
 
         ''' <summary>Builds a WPF button for this ButtonInfo; the data context is that of where it is shown.</summary>
         Friend Function CrearBoton(Optional fuente As Object = Nothing) As Button
             Dim b As New Button With {.Padding = New Thickness(4, 0, 4, 0), .Focusable = False, .ToolTip = ToolTip}
-            Dim img As Object = Nothing
-            If Glyph IsNot Nothing Then
-                Try
-                    img = New Image With {.Source = If(TryCast(Glyph, ImageSource), CType(New ImageSourceConverter().ConvertFrom(Glyph.ToString()), ImageSource)), .Width = 16, .Height = 16}
-                Catch
-                End Try
-            End If
-            b.Content = If(Content, If(img, TextoGlyph()))
+            b.Content = If(Content, TextoGlyph())
             AddHandler b.Click, Sub(s, e)
-                                    If Command IsNot Nothing AndAlso Command.CanExecute(CommandParameter) Then Command.Execute(CommandParameter)
+                                    If Command IsNot Nothing AndAlso Command.CanExecute(Nothing) Then Command.Execute(Nothing)
                                     RaiseEvent Click(Me, New RoutedEventArgs(ButtonBase.ClickEvent, b))
                                 End Sub
             Return b
@@ -404,15 +379,6 @@ Namespace DevExpress.Xpf.Editors
                                                   End Sub
             Raiz = Fecha
         End Sub
-
-        Public Property DateTime As Date
-            Get
-                Return If(Fecha.SelectedDate, Date.MinValue)
-            End Get
-            Set(value As Date)
-                EditValue = value
-            End Set
-        End Property
 
         Protected Overrides Sub MostrarValor(valor As Object)
             Dim d As Date? = Nothing
@@ -467,15 +433,6 @@ Namespace DevExpress.Xpf.Editors
             End Set
         End Property
 
-        Public Property IsThreeState As Boolean
-            Get
-                Return Casilla.IsThreeState
-            End Get
-            Set(value As Boolean)
-                Casilla.IsThreeState = value
-            End Set
-        End Property
-
         Private Sub OnIsCheckedChanged(v As Boolean?)
             If Not Sincronizando Then ValorDesdeEditor(v)
             If v.HasValue Then
@@ -505,10 +462,6 @@ Namespace DevExpress.Xpf.Editors
 
     Partial Public Class BaseEditStyleSettings
         Inherits DependencyObject
-    End Class
-
-    Partial Public Class ComboBoxStyleSettings
-        Inherits BaseEditStyleSettings
     End Class
 
     Partial Public Class ComboBoxRadioStyleSettings
@@ -575,12 +528,6 @@ Namespace DevExpress.Xpf.Editors
             End Set
         End Property
 
-        Public ReadOnly Property SelectedItem As Object
-            Get
-                Return Lista.SelectedItem
-            End Get
-        End Property
-
         Private Function ValorSeleccionado() As Object
             If Lista.SelectedItem Is Nothing Then Return Nothing
             Return If(String.IsNullOrEmpty(ValueMember), Lista.SelectedItem, LeerValor(Lista.SelectedItem, ValueMember))
@@ -636,18 +583,6 @@ Namespace DevExpress.Xpf.Editors.Settings
     End Class
 
     Partial Public Class TextEditSettings
-        Inherits BaseEditSettings
-    End Class
-
-    Partial Public Class MemoEditSettings
-        Inherits TextEditSettings
-    End Class
-
-    Partial Public Class DateEditSettings
-        Inherits TextEditSettings
-    End Class
-
-    Partial Public Class CheckEditSettings
         Inherits BaseEditSettings
     End Class
 

@@ -137,20 +137,6 @@ Namespace DevExpress.Xpf.Grid
         Public ReadOnly Property RowHandle As Integer
     End Class
 
-    Partial Public Class CurrentItemChangedEventArgs
-        Inherits RoutedEventArgs
-        Public Sub New(oldItem As Object, newItem As Object)
-            Me.OldItem = oldItem
-            Me.NewItem = newItem
-        End Sub
-        Public ReadOnly Property OldItem As Object
-        Public ReadOnly Property NewItem As Object
-    End Class
-
-    Partial Public Class GridSelectionChangedEventArgs
-        Inherits RoutedEventArgs
-    End Class
-
     ''' <summary>Where a point of the grid is: the row handle and column under an element.</summary>
     Partial Public Class TableViewHitInfo
         Public Property RowHandle As Integer = DataControlBase.InvalidRowHandle
@@ -158,22 +144,11 @@ Namespace DevExpress.Xpf.Grid
         Public Property InRow As Boolean
     End Class
 
-    Partial Public Class RowDoubleClickEventArgs
-        Inherits RoutedEventArgs
-        Public Sub New(hitInfo As TableViewHitInfo)
-            Me.HitInfo = hitInfo
-        End Sub
-        Public ReadOnly Property HitInfo As TableViewHitInfo
-    End Class
-
     Public Delegate Sub CellValueChangedEventHandler(sender As Object, e As CellValueChangedEventArgs)
     Public Delegate Sub InitNewRowEventHandler(sender As Object, e As InitNewRowEventArgs)
     Public Delegate Sub RowEventHandler(sender As Object, e As RowEventArgs)
     Public Delegate Sub GridRowValidationEventHandler(sender As Object, e As GridRowValidationEventArgs)
     Public Delegate Sub ShowingEditorEventHandler(sender As Object, e As ShowingEditorEventArgs)
-    Public Delegate Sub CurrentItemChangedEventHandler(sender As Object, e As CurrentItemChangedEventArgs)
-    Public Delegate Sub GridSelectionChangedEventHandler(sender As Object, e As GridSelectionChangedEventArgs)
-    Public Delegate Sub RowDoubleClickEventHandler(sender As Object, e As RowDoubleClickEventArgs)
 
     ''' <summary>A row of the grid as the cell data sees it.</summary>
     Partial Public Class RowData
@@ -225,15 +200,11 @@ Namespace DevExpress.Xpf.Grid
         Public Shared ReadOnly ItemsSourceProperty As DependencyProperty = DependencyProperty.Register("ItemsSource", GetType(Object), GetType(GridControl),
             New PropertyMetadata(Nothing, Sub(d, e) CType(d, GridControl).OnItemsSourceChanged()))
         Public Shared ReadOnly CurrentItemProperty As DependencyProperty = DependencyProperty.Register("CurrentItem", GetType(Object), GetType(GridControl),
-            New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) CType(d, GridControl).OnCurrentItemChanged(e.OldValue, e.NewValue)))
+            New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) CType(d, GridControl).OnCurrentItemChanged(e.NewValue)))
         Public Shared ReadOnly SelectedItemProperty As DependencyProperty = DependencyProperty.Register("SelectedItem", GetType(Object), GetType(GridControl),
             New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
         Public Shared ReadOnly SelectedItemsProperty As DependencyProperty = DependencyProperty.Register("SelectedItems", GetType(IList), GetType(GridControl),
             New PropertyMetadata(Nothing, Sub(d, e) CType(d, GridControl).OnSelectedItemsChanged(CType(e.OldValue, IList), CType(e.NewValue, IList))))
-
-        Public Event CurrentItemChanged As CurrentItemChangedEventHandler
-        Public Event SelectionChanged As GridSelectionChangedEventHandler
-        Public Event CustomSummary As DevExpress.Data.CustomSummaryEventHandler
 
         Public Sub New()
             Template = plantillaGrid
@@ -247,7 +218,6 @@ Namespace DevExpress.Xpf.Grid
             AddHandler Rejilla.InitializingNewItem, AddressOf Rejilla_InitializingNewItem
             AddHandler Rejilla.CellEditEnding, AddressOf Rejilla_CellEditEnding
             AddHandler Rejilla.RowEditEnding, AddressOf Rejilla_RowEditEnding
-            AddHandler Rejilla.MouseDoubleClick, AddressOf Rejilla_MouseDoubleClick
             SelectedItems = New ObservableCollection(Of Object)
             View = New TableView
         End Sub
@@ -362,16 +332,6 @@ Namespace DevExpress.Xpf.Grid
             If lista Is Nothing OrElse listIndex < 0 Then Return InvalidRowHandle
             Dim item = If(TypeOf lista Is IList, If(listIndex < CType(lista, IList).Count, CType(lista, IList)(listIndex), Nothing), lista.Cast(Of Object)().ElementAtOrDefault(listIndex))
             Return RowHandleDe(item)
-        End Function
-
-        Public Function GetListIndexByRowHandle(rowHandle As Integer) As Integer
-            Dim lista = TryCast(ComoLista(ItemsSource), IList)
-            Dim item = GetRow(rowHandle)
-            Return If(lista Is Nothing OrElse item Is Nothing, -1, lista.IndexOf(item))
-        End Function
-
-        Public Function GetCellValue(rowHandle As Integer, fieldName As String) As Object
-            Return LeerValor(GetRow(rowHandle), fieldName)
         End Function
 
         Public Sub SetCellValue(rowHandle As Integer, fieldName As String, value As Object)
@@ -546,7 +506,7 @@ Namespace DevExpress.Xpf.Grid
             End Try
         End Sub
 
-        Private Sub OnCurrentItemChanged(anterior As Object, actual As Object)
+        Private Sub OnCurrentItemChanged(actual As Object)
             If Not sincronizando AndAlso actual IsNot Nothing AndAlso Rejilla.Items.Contains(actual) Then
                 sincronizando = True
                 Try
@@ -557,7 +517,6 @@ Namespace DevExpress.Xpf.Grid
                     sincronizando = False
                 End Try
             End If
-            RaiseEvent CurrentItemChanged(Me, New CurrentItemChangedEventArgs(anterior, actual))
         End Sub
 
         Private Sub Rejilla_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
@@ -575,7 +534,6 @@ Namespace DevExpress.Xpf.Grid
                 End Try
             End If
             SincronizarActual()
-            RaiseEvent SelectionChanged(Me, New GridSelectionChangedEventArgs)
         End Sub
 
         Private Sub OnSelectedItemsChanged(anterior As IList, actual As IList)
@@ -612,11 +570,6 @@ Namespace DevExpress.Xpf.Grid
             If fila IsNot Nothing AndAlso fila.Item IsNot CollectionView.NewItemPlaceholder AndAlso Rejilla.CurrentItem IsNot fila.Item Then
                 Rejilla.CurrentItem = fila.Item
             End If
-        End Sub
-
-        Private Sub Rejilla_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
-            Dim hi = CalcHitInfo(TryCast(e.OriginalSource, DependencyObject))
-            If hi.InRow AndAlso Tabla IsNot Nothing Then Tabla.OnRowDoubleClick(New RowDoubleClickEventArgs(hi))
         End Sub
 
         ' ---- editing ----
@@ -695,7 +648,7 @@ Namespace DevExpress.Xpf.Grid
         End Sub
     End Class
 
-    ''' <summary>A grid column: FieldName, Header, EditSettings (ComboBoxEditSettings, ButtonEditSettings, CheckEditSettings...), CellTemplate.</summary>
+    ''' <summary>A grid column: FieldName, Header, EditSettings (ComboBoxEditSettings, ButtonEditSettings...), CellTemplate.</summary>
     Partial Public Class GridColumn
         Inherits FrameworkContentElement
 
@@ -776,7 +729,7 @@ Namespace DevExpress.Xpf.Grid
                 If String.IsNullOrEmpty(cb.ValueMember) Then c.SelectedItemBinding = enlace Else c.SelectedValueBinding = enlace
                 BindingOperations.SetBinding(c, DataGridComboBoxColumn.ItemsSourceProperty, New System.Windows.Data.Binding("ItemsSource") With {.Source = cb})
                 dc = c
-            ElseIf TypeOf EditSettings Is CheckEditSettings OrElse (tipo IsNot Nothing AndAlso If(Nullable.GetUnderlyingType(tipo), tipo) Is GetType(Boolean)) Then
+            ElseIf tipo IsNot Nothing AndAlso If(Nullable.GetUnderlyingType(tipo), tipo) Is GetType(Boolean) Then
                 dc = New DataGridCheckBoxColumn With {.Binding = enlace}
             Else
                 Dim estilo As New Style(GetType(TextBlock))
@@ -908,7 +861,6 @@ Namespace DevExpress.Xpf.Grid
         Public Event RowUpdated As RowEventHandler
         Public Event ValidateRow As GridRowValidationEventHandler
         Public Event ShowingEditor As ShowingEditorEventHandler
-        Public Event RowDoubleClick As RowDoubleClickEventHandler
 
         Protected Friend Overridable Sub OnCellValueChanged(e As CellValueChangedEventArgs)
             RaiseEvent CellValueChanged(Me, e)
@@ -924,9 +876,6 @@ Namespace DevExpress.Xpf.Grid
         End Sub
         Protected Friend Overridable Sub OnShowingEditor(e As ShowingEditorEventArgs)
             RaiseEvent ShowingEditor(Me, e)
-        End Sub
-        Protected Friend Overridable Sub OnRowDoubleClick(e As RowDoubleClickEventArgs)
-            RaiseEvent RowDoubleClick(Me, e)
         End Sub
 
         Public Property NewItemRowPosition As NewItemRowPosition

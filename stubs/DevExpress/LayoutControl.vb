@@ -179,7 +179,6 @@ Namespace DevExpress.Xpf.LayoutControl
         Private altoContenido As Double
 
         Public Shared ReadOnly AllowVerticalSizingProperty As DependencyProperty = DependencyProperty.RegisterAttached("AllowVerticalSizing", GetType(Boolean), GetType(LayoutControl))
-        Public Shared ReadOnly AllowHorizontalSizingProperty As DependencyProperty = DependencyProperty.RegisterAttached("AllowHorizontalSizing", GetType(Boolean), GetType(LayoutControl))
 
         Public Sub New()
             ClipToBounds = True
@@ -192,12 +191,6 @@ Namespace DevExpress.Xpf.LayoutControl
         End Function
         Public Shared Sub SetAllowVerticalSizing(d As DependencyObject, value As Boolean)
             d.SetValue(AllowVerticalSizingProperty, value)
-        End Sub
-        Public Shared Function GetAllowHorizontalSizing(d As DependencyObject) As Boolean
-            Return CBool(d.GetValue(AllowHorizontalSizingProperty))
-        End Function
-        Public Shared Sub SetAllowHorizontalSizing(d As DependencyObject, value As Boolean)
-            d.SetValue(AllowHorizontalSizingProperty, value)
         End Sub
 
         Protected Overrides ReadOnly Property VisualChildrenCount As Integer

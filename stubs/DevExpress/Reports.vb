@@ -5,13 +5,9 @@ Imports System.IO
 Namespace DevExpress.XtraReports.UI
 
     Partial Public Class XtraReport
-        Implements IDisposable
-
         Private layout As Byte()
 
         Public Property DataSource As Object
-        Public Property DataMember As String
-        Public Property Name As String
         Public Property DisplayName As String
 
         ''' <summary>Reads the whole layout from the start of the stream.</summary>
@@ -23,20 +19,9 @@ Namespace DevExpress.XtraReports.UI
             End Using
         End Sub
 
-        Public Sub LoadLayout(fileName As String)
-            layout = File.ReadAllBytes(fileName)
-        End Sub
-
         ''' <summary>Writes the layout that was loaded (nothing for a new, empty report).</summary>
         Public Sub SaveLayout(stream As Stream)
             If layout IsNot Nothing Then stream.Write(layout, 0, layout.Length)
-        End Sub
-
-        Public Sub SaveLayout(fileName As String)
-            File.WriteAllBytes(fileName, If(layout, New Byte() {}))
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
@@ -44,12 +29,8 @@ End Namespace
 
 Namespace DevExpress.XtraReports.UserDesigner
 
-    ''' <summary>The report designer controller: keeps the report it is given.</summary>
+    ''' <summary>The report designer controller (the screen only declares one).</summary>
     Partial Public Class XRDesignMdiController
-        Public Property Report As DevExpress.XtraReports.UI.XtraReport
-        Public Sub OpenReport(report As DevExpress.XtraReports.UI.XtraReport)
-            Me.Report = report
-        End Sub
     End Class
 
 End Namespace

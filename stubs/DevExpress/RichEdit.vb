@@ -28,8 +28,6 @@ Namespace DevExpress.Xpf.RichEdit
 
     Partial Public Class DXRichEditMailMergeOptions
         Public Property DataSource As Object
-        Public Property DataMember As String
-        Public Property ViewMergedData As Boolean
     End Class
 
     Partial Public Class DXRichEditControlOptions
@@ -47,7 +45,6 @@ Namespace DevExpress.Xpf.RichEdit
 
         Public Sub New()
             Template = plantillaEditor
-            AddHandler caja.TextChanged, Sub() Modified = True
         End Sub
 
         Private ReadOnly Property RaizAnfitrion As UIElement Implements IAnfitrion.Raiz
@@ -57,24 +54,6 @@ Namespace DevExpress.Xpf.RichEdit
         End Property
 
         Public ReadOnly Property Options As New DXRichEditControlOptions
-        Public Property Modified As Boolean
-
-        Public Property Text As String
-            Get
-                Return caja.Text
-            End Get
-            Set(value As String)
-                caja.Text = value
-            End Set
-        End Property
-
-        Public Sub CreateNewDocument()
-            documento = Nothing
-            formato = DocumentFormat.PlainText
-            caja.IsReadOnly = False
-            caja.Text = ""
-            Modified = False
-        End Sub
 
         ''' <summary>Keeps the document; only plain text can be shown and edited here.</summary>
         Public Sub LoadDocument(stream As Stream, documentFormat As DocumentFormat)
@@ -86,26 +65,12 @@ Namespace DevExpress.Xpf.RichEdit
             Dim texto = formato = DocumentFormat.PlainText OrElse formato = DocumentFormat.Html OrElse formato = DocumentFormat.Rtf
             caja.IsReadOnly = Not texto
             caja.Text = If(texto, Encoding.UTF8.GetString(documento), String.Format("[{0}: {1} bytes]", formato, documento.Length))
-            Modified = False
-        End Sub
-
-        Public Sub LoadDocument(fileName As String, documentFormat As DocumentFormat)
-            Using f = File.OpenRead(fileName)
-                LoadDocument(f, documentFormat)
-            End Using
         End Sub
 
         ''' <summary>Writes the document: the edited text for a text document, else the bytes that were loaded.</summary>
         Public Sub SaveDocument(stream As Stream, documentFormat As DocumentFormat)
             Dim datos = If(caja.IsReadOnly, If(documento, New Byte() {}), Encoding.UTF8.GetBytes(caja.Text))
             stream.Write(datos, 0, datos.Length)
-            Modified = False
-        End Sub
-
-        Public Sub SaveDocument(fileName As String, documentFormat As DocumentFormat)
-            Using f = File.Create(fileName)
-                SaveDocument(f, documentFormat)
-            End Using
         End Sub
     End Class
 

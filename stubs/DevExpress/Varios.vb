@@ -1,5 +1,5 @@
 ' Stand-in for the outside library DevExpress (small pieces reached from the app and the other stand-ins):
-' the error type of the validation errors, the spell checker resource and the grid's custom summary arguments.
+' the error type of the validation errors, and the spell checker resource.
 Imports System.Windows
 
 Namespace DevExpress.XtraEditors.DXErrorProvider
@@ -21,18 +21,5 @@ Namespace DevExpress.Xpf.SpellChecker
         Inherits DependencyObject
         Public Property CheckAsYouType As Boolean
     End Class
-
-End Namespace
-
-Namespace DevExpress.Data
-
-    Partial Public Class CustomSummaryEventArgs
-        Inherits EventArgs
-        Public Property Row As Object
-        Public Property FieldValue As Object
-        Public Property TotalValue As Object
-    End Class
-
-    Public Delegate Sub CustomSummaryEventHandler(sender As Object, e As CustomSummaryEventArgs)
 
 End Namespace

@@ -331,12 +331,6 @@ Namespace tsWPF
     Public Class ListaErroresValidacion
         Private ReadOnly Errores As New List(Of ErrorValidacion)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Errores.Count
-            End Get
-        End Property
-
         ''' <summary>Adds (or replaces, by Clave) an error and marks e invalid with its message.</summary>
         Public Sub AgregaError(ev As ErrorValidacion, Optional e As ValidationEventArgs = Nothing)
             If ev.Clave IsNot Nothing Then EliminaError(ev.Clave)

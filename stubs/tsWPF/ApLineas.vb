@@ -19,15 +19,14 @@ Namespace tsWPF
 
         Public ReadOnly Property uc As IApLineas
         Public ReadOnly Property ContenedorL As New Contenedor
-        Public ReadOnly Property DocPanel As DocumentPanel
         Public ReadOnly Property dcfg As tsl5.Datos.DatosConfiguracionCliente
         Public ReadOnly Property dcn As tsl5.Datos.DatosConexionCliente
         Public ReadOnly Property dsc As tsl5.Datos.DatosSesionCliente
         Public ReadOnly Property OtrosParametros As String
-        ''' <summary>The rows shown (what the screen's EstableceDataContext gave).</summary>
-        Public ReadOnly Property DataContext As Object
-
         Private ctx As ObjectContext
+        Private DocPanel As DocumentPanel
+        ' The rows shown (what the screen's EstableceDataContext gave).
+        Private DataContext As Object
         Private Permisos As Permisos
         Private ReadOnly Grupo As DocumentGroup
         Private ReadOnly EditarEnDobleClick As Boolean
@@ -59,7 +58,7 @@ Namespace tsWPF
 
         Private Sub Abre(id As String)
             Try
-                _DocPanel = Sesion.NuevaPestaña(Grupo, id, uc.Titulo, ContenedorL, uc, Me)
+                DocPanel = Sesion.NuevaPestaña(Grupo, id, uc.Titulo, ContenedorL, uc, Me)
                 uc.EstableceApLin(Me)
                 ctx = uc.ObtieneContexto(dcn)
                 Permisos = If(uc.ObtienePermisos(), New Permisos)
@@ -85,7 +84,7 @@ Namespace tsWPF
         Private Sub Carga(BackGround As Boolean)
             Dim g = uc.ObtieneRejilla(), campo = uc.ObtieneCampoIndice()
             Dim clave = If(g?.CurrentItem Is Nothing OrElse String.IsNullOrEmpty(campo), Nothing, Valor(g.CurrentItem, campo))
-            uc.EstableceDataContext(_DataContext, BackGround)
+            uc.EstableceDataContext(DataContext, BackGround)
             If clave Is Nothing OrElse g.ItemsSource Is Nothing Then Return
             g.CurrentItem = CType(g.ItemsSource, IEnumerable).Cast(Of Object).FirstOrDefault(Function(x) Equals(Valor(x, campo), clave))
         End Sub

@@ -304,12 +304,6 @@ Namespace tsWPF
         Public Property HorizontalContentAlignment As HorizontalAlignment = HorizontalAlignment.Stretch
     End Class
 
-    Public Class tsComboBoxEditSettings
-        Inherits ComboBoxEditSettings
-        ''' <summary>Identifier of the list this combo shows.</summary>
-        Public Property Guid_v2 As String
-    End Class
-
     ''' <summary>
     ''' The framework grid: a context menu ready for the hosts, the selected rows as ElementosSeleccionados,
     ''' deletion of the current row (Delete key in maintenance grids and grids that add rows; menu in maintenance grids) with AntesEliminar/DespuesEliminar,

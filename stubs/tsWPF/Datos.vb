@@ -40,11 +40,9 @@ Namespace tsWPF
         Public Property Clave As String
         Public Property Control As Object
         Public Property Mensaje As String
-        Public Property Datos As Object
-        Public Property Tipo As DevExpress.XtraEditors.DXErrorProvider.ErrorType
 
         Public Sub New(Clave As String, Control As Object, Mensaje As String, Optional Datos As Object = Nothing, Optional Tipo As DevExpress.XtraEditors.DXErrorProvider.ErrorType = DevExpress.XtraEditors.DXErrorProvider.ErrorType.Critical)
-            Me.Clave = Clave : Me.Control = Control : Me.Mensaje = Mensaje : Me.Datos = Datos : Me.Tipo = Tipo
+            Me.Clave = Clave : Me.Control = Control : Me.Mensaje = Mensaje
         End Sub
     End Class
 
