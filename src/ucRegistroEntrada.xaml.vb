@@ -191,7 +191,7 @@ Public Class ucRegistroEntrada
             ' with different departments is allowed.
             If (From x In re.remitentesregistroentrada
                 Group x By RemitenteCampo =
-                         New With {x.idComunicante, x.idDepartamentoOPersona} Into Group
+                         New With {Key x.idComunicante, Key x.idDepartamentoOPersona} Into Group
                 Where Group.Count > 1).Any Then Throw New Exception("Existe algún remitente repetido")
 
             ' Blank phone and email are filled from the entity's defaults, so r.entidades must be
