@@ -499,6 +499,16 @@ CREATE TRIGGER firmantesregistro_bu BEFORE UPDATE ON firmantesregistro FOR EACH 
   SET NEW.ApellidosNombre = (SELECT ApellidosNombre FROM personas WHERE idPersona = NEW.idPersona);
 CREATE TRIGGER personas_au AFTER UPDATE ON personas FOR EACH ROW
   UPDATE firmantesregistro SET ApellidosNombre = NEW.ApellidosNombre WHERE idPersona = NEW.idPersona;
+-- An exit register is validated (its last validator's date) once every validator of it has a date; pending (NULL) till then.
+CREATE TRIGGER validadoresregistrosalida_ai AFTER INSERT ON validadoresregistrosalida FOR EACH ROW
+  UPDATE registrosalida r SET FechaValidacion = (SELECT IF(COUNT(*) = COUNT(v.FechaValidacion), MAX(v.FechaValidacion), NULL)
+    FROM validadoresregistrosalida v WHERE v.idRegistroSalida = r.idRegistroSalida) WHERE idRegistroSalida = NEW.idRegistroSalida;
+CREATE TRIGGER validadoresregistrosalida_au AFTER UPDATE ON validadoresregistrosalida FOR EACH ROW
+  UPDATE registrosalida r SET FechaValidacion = (SELECT IF(COUNT(*) = COUNT(v.FechaValidacion), MAX(v.FechaValidacion), NULL)
+    FROM validadoresregistrosalida v WHERE v.idRegistroSalida = r.idRegistroSalida) WHERE idRegistroSalida IN (OLD.idRegistroSalida, NEW.idRegistroSalida);
+CREATE TRIGGER validadoresregistrosalida_ad AFTER DELETE ON validadoresregistrosalida FOR EACH ROW
+  UPDATE registrosalida r SET FechaValidacion = (SELECT IF(COUNT(*) = COUNT(v.FechaValidacion), MAX(v.FechaValidacion), NULL)
+    FROM validadoresregistrosalida v WHERE v.idRegistroSalida = r.idRegistroSalida) WHERE idRegistroSalida = OLD.idRegistroSalida;
 
 -- Registers with what the lists search: senders/recipients as text, and the people concerned as ';id;id;'
 -- (entry: the recipient persons, for "Míos"; exit: the validators' persons, for the validator's filter).

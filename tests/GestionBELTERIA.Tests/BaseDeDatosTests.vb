@@ -4,7 +4,8 @@ Imports MySqlConnector
 ''' <summary>
 ''' The schema db/gestioncacoa.sql that .ci/run loads into its own MariaDB (connection string in
 ''' GESTIONCACOA_BD): the views the register lists filter with ";id;" as the screens write it, the
-''' type delete that takes its senders and recipients along, and the given SQL that drops a login.
+''' type delete that takes its senders and recipients along, the given SQL that drops a login, and the
+''' exit register's FechaValidacion that its validators' dates set.
 ''' Each test works inside a transaction that is rolled back.
 ''' </summary>
 Public Class BaseDeDatosTests
@@ -86,6 +87,21 @@ Public Class BaseDeDatosTests
         Sql("DELETE FROM Usuarios WHERE idUsuario={0}", usuario)
         Assert.Equal(0L, Sql("SELECT COUNT(*) FROM usuarios WHERE idUsuario = {0}", usuario))
         Assert.Equal(DBNull.Value, Sql("SELECT idUsuario FROM personas WHERE idPersona = {0}", ana))
+    End Sub
+
+    <Fact>
+    Public Sub UnRegistroDeSalidaConDosValidadoresQuedaPendienteHastaQueValidanAmbos()
+        Dim rs = Nuevo("INSERT INTO registrosalida (idOrgano, FechaCreacion, FechaDocumento, PosicionSello) VALUES ({0}, NOW(), NOW(), 2)", Nuevo("INSERT INTO organos (Nombre) VALUES ('Órgano')"))
+        Dim validador = "INSERT INTO validadoresregistrosalida (idRegistroSalida, idFirmante) VALUES ({0}, {1})"
+        Dim firmante = "INSERT INTO firmantesregistro (idPersona) VALUES ({0})"
+        Dim ana = Nuevo(validador, rs, Nuevo(firmante, Persona("Ana"))), luis = Nuevo(validador, rs, Nuevo(firmante, Persona("Luis")))
+        ' The filter of ucRegistrosSalida's pending list, and what its VALIDAR writes for each validator.
+        Dim pendiente = "SELECT COUNT(*) FROM v_registrosalidaextendido WHERE idRegistroSalida = {0} AND FechaValidacion IS NULL"
+        Assert.Equal(1L, Sql(pendiente, rs))
+        Sql("UPDATE validadoresregistrosalida SET FechaValidacion = NOW() WHERE idValidador = {0}", ana)
+        Assert.Equal(1L, Sql(pendiente, rs))
+        Sql("UPDATE validadoresregistrosalida SET FechaValidacion = NOW() WHERE idValidador = {0}", luis)
+        Assert.Equal(0L, Sql(pendiente, rs))
     End Sub
 
 End Class
