@@ -97,7 +97,7 @@ Public Class ucRegistroEntrada
                  Where (x.FechaBaja Is Nothing OrElse x.idTipoRegistroEntrada = ns.idTipoRegistroEntrada) _
                    And (x.idOrgano Is Nothing OrElse x.idOrgano = ns.idOrgano)).ToList
         cbTipo.ItemsSource = tipos
-        cbOrgano.ItemsSource = bd.organos.ToList
+        cbOrgano.ItemsSource = bd.organos.ToList.Where(Function(x) Utilidades.idOrgano Is Nothing OrElse x.idOrgano = Utilidades.idOrgano).ToList
         cbRemitente.ItemsSource = (From x In bd.entidades
                                    Where x.FechaBaja = Nothing
                                    Order By x.RazonSocial).ToList

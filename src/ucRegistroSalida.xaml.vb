@@ -648,7 +648,7 @@ Public Class ucRegistroSalida
         ' organ or the entry's organ are offered.
         cbTipo.ItemsSource = (From x In bd.tiposregistrosalida Where (x.FechaBaja Is Nothing OrElse x.idTipoRegistroSalida = RS.idTipoRegistroSalida) And (x.idOrgano Is Nothing OrElse x.idOrgano = RS.idOrgano))
         cbPosicion.ItemsSource = tsl5.DescripcionValor.EnumADescripcionValor(GetType(Comun.Esquinas))
-        cbOrgano.ItemsSource = bd.organos.ToList
+        cbOrgano.ItemsSource = bd.organos.ToList.Where(Function(x) idOrgano Is Nothing OrElse x.idOrgano = idOrgano).ToList
     End Sub
 
     Public Function ObtieneDataContext(ByVal ValorCampoIndice As Object, Optional ByVal BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
