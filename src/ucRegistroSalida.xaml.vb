@@ -544,6 +544,7 @@ Public Class ucRegistroSalida
                         re.Contenido = tre.Contenido
                         re.AsuntoCorreoTmp = tre.Asunto
                         re.CuerpoCorreoTmp = tre.Cuerpo
+                        re.idOrgano_Nulable = tre.idOrgano
 
                         If tre.idOrgano IsNot Nothing Then
                             re.idOrgano = tre.idOrgano

@@ -2,14 +2,14 @@
 Imports System.Xml.Serialization
 
 Partial Public Class registroentrada
-    ''' <summary>idOrgano with Nothing in place of 0, for the organ combo (an unset organ is Nothing).</summary>
+    ''' <summary>idOrgano with Nothing in place of 0, for the organ combo (an unset organ is Nothing; setting Nothing leaves it).</summary>
     <XmlIgnore>
     Public Property idOrgano_Nulable As Integer?
         Get
             Return If(idOrgano = 0, CType(Nothing, Integer?), idOrgano)
         End Get
         Set(value As Integer?)
-            idOrgano = If(value, 0)
+            If value.HasValue Then idOrgano = value.Value
             OnPropertyChanged("idOrgano_Nulable")
         End Set
     End Property
@@ -22,14 +22,14 @@ Partial Public Class registroentrada
 End Class
 
 Partial Public Class registrosalida
-    ''' <summary>idOrgano with Nothing in place of 0, for the organ combo (an unset organ is Nothing).</summary>
+    ''' <summary>idOrgano with Nothing in place of 0, for the organ combo (an unset organ is Nothing; setting Nothing leaves it).</summary>
     <XmlIgnore>
     Public Property idOrgano_Nulable As Integer?
         Get
             Return If(idOrgano = 0, CType(Nothing, Integer?), idOrgano)
         End Get
         Set(value As Integer?)
-            idOrgano = If(value, 0)
+            If value.HasValue Then idOrgano = value.Value
             OnPropertyChanged("idOrgano_Nulable")
         End Set
     End Property

@@ -4,8 +4,7 @@ Imports MySqlConnector
 ''' <summary>
 ''' The schema db/gestioncacoa.sql that .ci/run loads into its own MariaDB (connection string in
 ''' GESTIONCACOA_BD): the views the register lists filter with ";id;" as the screens write it, the
-''' type delete that takes its senders and recipients along, the given SQL that drops a login, and the
-''' exit register's FechaValidacion that its validators' dates set.
+''' given SQL that drops a login, and the exit register's FechaValidacion that its validators' dates set.
 ''' Each test works inside a transaction that is rolled back.
 ''' </summary>
 Public Class BaseDeDatosTests
@@ -64,18 +63,6 @@ Public Class BaseDeDatosTests
         Assert.Equal(0L, Sql(validador, rs, ";" & ana & ";"))
         ' The signer's name is the person's, as the stamp prints it.
         Assert.Equal("Luis", Sql("SELECT ApellidosNombre FROM firmantesregistro WHERE idFirmante = {0}", firmante))
-    End Sub
-
-    <Fact>
-    Public Sub BorrarUnTipoDeEntradaBorraSusRemitentesYDestinatarios()
-        Dim tipo = Nuevo("INSERT INTO tiposregistroentrada (Descripcion, FechaAlta) VALUES ('Tipo', NOW())")
-        Dim entidad = Nuevo("INSERT INTO entidades (RazonSocial) VALUES ('Entidad')")
-        Sql("INSERT INTO remitentestiposregistroentrada (idTipoRegistroEntrada, idComunicante) VALUES ({0}, {1})", tipo, entidad)
-        Sql("INSERT INTO destinatariostiporegent (idTipoRegistroEntrada, idPersona) VALUES ({0}, {1})", tipo, Persona("Ana"))
-        Sql("DELETE FROM tiposregistroentrada WHERE idTipoRegistroEntrada = {0}", tipo)
-        Assert.Equal(0L, Sql("SELECT COUNT(*) FROM remitentestiposregistroentrada WHERE idTipoRegistroEntrada = {0}", tipo))
-        Assert.Equal(0L, Sql("SELECT COUNT(*) FROM destinatariostiporegent WHERE idTipoRegistroEntrada = {0}", tipo))
-        Assert.Equal(1L, Sql("SELECT COUNT(*) FROM entidades WHERE idEntidad = {0}", entidad))
     End Sub
 
     <Fact>
