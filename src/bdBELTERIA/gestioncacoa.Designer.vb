@@ -1,11 +1,9 @@
 ' Entity Data Model classes of the database gestioncacoa (EF4 ObjectContext, EntityObject code-generation style).
 ' The metadata gestioncacoa.csdl/.ssdl/.msl embedded in this assembly describes the same types.
-Imports System.ComponentModel
 Imports System.Data.EntityClient
 Imports System.Data.Metadata.Edm
 Imports System.Data.Objects
 Imports System.Data.Objects.DataClasses
-Imports System.Runtime.Serialization
 Imports System.Xml.Serialization
 Imports bdBELTERIA.Seguridad
 
@@ -380,112 +378,8 @@ Partial Public Class gestioncacoaEntities
     End Property
     Private _validadorestiposregistrosalida As ObjectSet(Of validadorestiposregistrosalida)
 
-    Public Sub AddToautorizacionesgrupos(autorizacionesgrupos As autorizacionesgrupos)
-        MyBase.AddObject("autorizacionesgrupos", autorizacionesgrupos)
-    End Sub
-
-    Public Sub AddToautorizacionesusuarios(autorizacionesusuarios As autorizacionesusuarios)
-        MyBase.AddObject("autorizacionesusuarios", autorizacionesusuarios)
-    End Sub
-
-    Public Sub AddTocertificados(certificados As certificados)
-        MyBase.AddObject("certificados", certificados)
-    End Sub
-
-    Public Sub AddTocodigospostales(codigospostales As codigospostales)
-        MyBase.AddObject("codigospostales", codigospostales)
-    End Sub
-
-    Public Sub AddTocomponentesentidades(componentesentidades As componentesentidades)
-        MyBase.AddObject("componentesentidades", componentesentidades)
-    End Sub
-
-    Public Sub AddTocorreos(correos As correos)
-        MyBase.AddObject("correos", correos)
-    End Sub
-
-    Public Sub AddTocuentascorreo(cuentascorreo As cuentascorreo)
-        MyBase.AddObject("cuentascorreo", cuentascorreo)
-    End Sub
-
-    Public Sub AddTodestinatariosregent(destinatariosregent As destinatariosregent)
-        MyBase.AddObject("destinatariosregent", destinatariosregent)
-    End Sub
-
-    Public Sub AddTodestinatariosregistrosalida(destinatariosregistrosalida As destinatariosregistrosalida)
-        MyBase.AddObject("destinatariosregistrosalida", destinatariosregistrosalida)
-    End Sub
-
-    Public Sub AddTodestinatariostiporegent(destinatariostiporegent As destinatariostiporegent)
-        MyBase.AddObject("destinatariostiporegent", destinatariostiporegent)
-    End Sub
-
-    Public Sub AddTodestinatariostiposregistrosalida(destinatariostiposregistrosalida As destinatariostiposregistrosalida)
-        MyBase.AddObject("destinatariostiposregistrosalida", destinatariostiposregistrosalida)
-    End Sub
-
-    Public Sub AddToentidades(entidades As entidades)
-        MyBase.AddObject("entidades", entidades)
-    End Sub
-
-    Public Sub AddToenumeraciones(enumeraciones As enumeraciones)
-        MyBase.AddObject("enumeraciones", enumeraciones)
-    End Sub
-
-    Public Sub AddToficheros(ficheros As ficheros)
-        MyBase.AddObject("ficheros", ficheros)
-    End Sub
-
     Public Sub AddToficherosconfiguracion(ficherosconfiguracion As ficherosconfiguracion)
         MyBase.AddObject("ficherosconfiguracion", ficherosconfiguracion)
-    End Sub
-
-    Public Sub AddTofirmantesregistro(firmantesregistro As firmantesregistro)
-        MyBase.AddObject("firmantesregistro", firmantesregistro)
-    End Sub
-
-    Public Sub AddTogruposenumeraciones(gruposenumeraciones As gruposenumeraciones)
-        MyBase.AddObject("gruposenumeraciones", gruposenumeraciones)
-    End Sub
-
-    Public Sub AddTogruposmenus(gruposmenus As gruposmenus)
-        MyBase.AddObject("gruposmenus", gruposmenus)
-    End Sub
-
-    Public Sub AddTogruposusuarios(gruposusuarios As gruposusuarios)
-        MyBase.AddObject("gruposusuarios", gruposusuarios)
-    End Sub
-
-    Public Sub AddTologs(logs As logs)
-        MyBase.AddObject("logs", logs)
-    End Sub
-
-    Public Sub AddTomunicipios(municipios As municipios)
-        MyBase.AddObject("municipios", municipios)
-    End Sub
-
-    Public Sub AddToorganos(organos As organos)
-        MyBase.AddObject("organos", organos)
-    End Sub
-
-    Public Sub AddTopalabrasenpdf(palabrasenpdf As palabrasenpdf)
-        MyBase.AddObject("palabrasenpdf", palabrasenpdf)
-    End Sub
-
-    Public Sub AddTopermisos(permisos As permisos)
-        MyBase.AddObject("permisos", permisos)
-    End Sub
-
-    Public Sub AddTopersonas(personas As personas)
-        MyBase.AddObject("personas", personas)
-    End Sub
-
-    Public Sub AddToplantillas(plantillas As plantillas)
-        MyBase.AddObject("plantillas", plantillas)
-    End Sub
-
-    Public Sub AddToprovincias(provincias As provincias)
-        MyBase.AddObject("provincias", provincias)
     End Sub
 
     Public Sub AddToregistroentrada(registroentrada As registroentrada)
@@ -494,34 +388,6 @@ Partial Public Class gestioncacoaEntities
 
     Public Sub AddToregistrosalida(registrosalida As registrosalida)
         MyBase.AddObject("registrosalida", registrosalida)
-    End Sub
-
-    Public Sub AddToremitentesregistroentrada(remitentesregistroentrada As remitentesregistroentrada)
-        MyBase.AddObject("remitentesregistroentrada", remitentesregistroentrada)
-    End Sub
-
-    Public Sub AddToremitentestiposregistroentrada(remitentestiposregistroentrada As remitentestiposregistroentrada)
-        MyBase.AddObject("remitentestiposregistroentrada", remitentestiposregistroentrada)
-    End Sub
-
-    Public Sub AddTotiposregistroentrada(tiposregistroentrada As tiposregistroentrada)
-        MyBase.AddObject("tiposregistroentrada", tiposregistroentrada)
-    End Sub
-
-    Public Sub AddTotiposregistrosalida(tiposregistrosalida As tiposregistrosalida)
-        MyBase.AddObject("tiposregistrosalida", tiposregistrosalida)
-    End Sub
-
-    Public Sub AddTousuarios(usuarios As usuarios)
-        MyBase.AddObject("usuarios", usuarios)
-    End Sub
-
-    Public Sub AddTovalidadoresregistrosalida(validadoresregistrosalida As validadoresregistrosalida)
-        MyBase.AddObject("validadoresregistrosalida", validadoresregistrosalida)
-    End Sub
-
-    Public Sub AddTovalidadorestiposregistrosalida(validadorestiposregistrosalida As validadorestiposregistrosalida)
-        MyBase.AddObject("validadorestiposregistrosalida", validadorestiposregistrosalida)
     End Sub
 
 End Class
@@ -534,11 +400,11 @@ Friend Module ModeloDatos
 
 End Module
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="autorizacionesgrupos"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="autorizacionesgrupos")>
 Partial Public Class autorizacionesgrupos
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idAutorizacionGrupo As Integer
         Get
             Return _idAutorizacionGrupo
@@ -549,7 +415,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _idAutorizacionGrupo As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idGrupo As Integer
         Get
             Return _idGrupo
@@ -560,7 +426,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _idGrupo As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idPermiso As Integer
         Get
             Return _idPermiso
@@ -571,7 +437,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _idPermiso As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirConsultas As Boolean
         Get
             Return _PermitirConsultas
@@ -582,7 +448,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _PermitirConsultas As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirNuevos As Boolean
         Get
             Return _PermitirNuevos
@@ -593,7 +459,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _PermitirNuevos As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirModificaciones As Boolean
         Get
             Return _PermitirModificaciones
@@ -604,7 +470,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _PermitirModificaciones As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirEliminaciones As Boolean
         Get
             Return _PermitirEliminaciones
@@ -615,7 +481,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _PermitirEliminaciones As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirImpresiones As Boolean
         Get
             Return _PermitirImpresiones
@@ -626,7 +492,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _PermitirImpresiones As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property OtrosPermisos As Boolean
         Get
             Return _OtrosPermisos
@@ -637,7 +503,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _OtrosPermisos As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirExportar As Boolean
         Get
             Return _PermitirExportar
@@ -648,7 +514,7 @@ Partial Public Class autorizacionesgrupos
     End Property
     Private _PermitirExportar As Boolean
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesgrupos_idPermiso", "permisos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesgrupos_idPermiso", "permisos")>
     Public Property permisos As permisos
         Get
             Return Relaciones(Me).GetRelatedReference(Of permisos)("gestioncacoaModel.FK_autorizacionesgrupos_idPermiso", "permisos").Value
@@ -658,23 +524,13 @@ Partial Public Class autorizacionesgrupos
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property permisosReference As EntityReference(Of permisos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of permisos)("gestioncacoaModel.FK_autorizacionesgrupos_idPermiso", "permisos")
-        End Get
-        Set(value As EntityReference(Of permisos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of permisos)("gestioncacoaModel.FK_autorizacionesgrupos_idPermiso", "permisos", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="autorizacionesusuarios"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="autorizacionesusuarios")>
 Partial Public Class autorizacionesusuarios
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idAutorizacionUsuario As Integer
         Get
             Return _idAutorizacionUsuario
@@ -685,7 +541,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _idAutorizacionUsuario As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idUsuario As Integer
         Get
             Return _idUsuario
@@ -696,7 +552,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _idUsuario As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idPermiso As Integer
         Get
             Return _idPermiso
@@ -707,7 +563,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _idPermiso As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirConsultas As Boolean
         Get
             Return _PermitirConsultas
@@ -718,7 +574,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _PermitirConsultas As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirNuevos As Boolean
         Get
             Return _PermitirNuevos
@@ -729,7 +585,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _PermitirNuevos As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirModificaciones As Boolean
         Get
             Return _PermitirModificaciones
@@ -740,7 +596,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _PermitirModificaciones As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirEliminaciones As Boolean
         Get
             Return _PermitirEliminaciones
@@ -751,7 +607,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _PermitirEliminaciones As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirImpresiones As Boolean
         Get
             Return _PermitirImpresiones
@@ -762,7 +618,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _PermitirImpresiones As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property OtrosPermisos As Boolean
         Get
             Return _OtrosPermisos
@@ -773,7 +629,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _OtrosPermisos As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PermitirExportar As Boolean
         Get
             Return _PermitirExportar
@@ -784,7 +640,7 @@ Partial Public Class autorizacionesusuarios
     End Property
     Private _PermitirExportar As Boolean
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesusuarios_idPermiso", "permisos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesusuarios_idPermiso", "permisos")>
     Public Property permisos As permisos
         Get
             Return Relaciones(Me).GetRelatedReference(Of permisos)("gestioncacoaModel.FK_autorizacionesusuarios_idPermiso", "permisos").Value
@@ -794,23 +650,13 @@ Partial Public Class autorizacionesusuarios
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property permisosReference As EntityReference(Of permisos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of permisos)("gestioncacoaModel.FK_autorizacionesusuarios_idPermiso", "permisos")
-        End Get
-        Set(value As EntityReference(Of permisos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of permisos)("gestioncacoaModel.FK_autorizacionesusuarios_idPermiso", "permisos", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="certificados"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="certificados")>
 Partial Public Class certificados
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idCertificado As Integer
         Get
             Return _idCertificado
@@ -821,7 +667,7 @@ Partial Public Class certificados
     End Property
     Private _idCertificado As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idPersona As Integer?
         Get
             Return _idPersona
@@ -832,7 +678,7 @@ Partial Public Class certificados
     End Property
     Private _idPersona As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Apellidos As String
         Get
             Return _Apellidos
@@ -843,7 +689,7 @@ Partial Public Class certificados
     End Property
     Private _Apellidos As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Nombre As String
         Get
             Return _Nombre
@@ -854,7 +700,7 @@ Partial Public Class certificados
     End Property
     Private _Nombre As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Codigo As String
         Get
             Return _Codigo
@@ -865,7 +711,7 @@ Partial Public Class certificados
     End Property
     Private _Codigo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Contenedor_Claves As Byte()
         Get
             Return StructuralObject.GetValidValue(_Contenedor_Claves)
@@ -876,7 +722,7 @@ Partial Public Class certificados
     End Property
     Private _Contenedor_Claves As Byte()
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property DNI As String
         Get
             Return _DNI
@@ -887,7 +733,7 @@ Partial Public Class certificados
     End Property
     Private _DNI As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CERT_ID As String
         Get
             Return _CERT_ID
@@ -898,7 +744,7 @@ Partial Public Class certificados
     End Property
     Private _CERT_ID As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property Fecha_Caducidad As Date
         Get
             Return _Fecha_Caducidad
@@ -909,7 +755,7 @@ Partial Public Class certificados
     End Property
     Private _Fecha_Caducidad As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property Fecha_Creacion As Date
         Get
             Return _Fecha_Creacion
@@ -920,7 +766,7 @@ Partial Public Class certificados
     End Property
     Private _Fecha_Creacion As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property Fecha_Validez As Date
         Get
             Return _Fecha_Validez
@@ -931,7 +777,7 @@ Partial Public Class certificados
     End Property
     Private _Fecha_Validez As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Ip_Expendedor As String
         Get
             Return _Ip_Expendedor
@@ -942,7 +788,7 @@ Partial Public Class certificados
     End Property
     Private _Ip_Expendedor As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Login_Expendedor As String
         Get
             Return _Login_Expendedor
@@ -953,7 +799,7 @@ Partial Public Class certificados
     End Property
     Private _Login_Expendedor As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Numero_Personal As String
         Get
             Return _Numero_Personal
@@ -964,7 +810,7 @@ Partial Public Class certificados
     End Property
     Private _Numero_Personal As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Tipo As String
         Get
             Return _Tipo
@@ -975,7 +821,7 @@ Partial Public Class certificados
     End Property
     Private _Tipo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Tipo_Contenido As String
         Get
             Return _Tipo_Contenido
@@ -986,7 +832,7 @@ Partial Public Class certificados
     End Property
     Private _Tipo_Contenido As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Titulo As String
         Get
             Return _Titulo
@@ -997,7 +843,7 @@ Partial Public Class certificados
     End Property
     Private _Titulo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Observaciones As String
         Get
             Return _Observaciones
@@ -1010,11 +856,11 @@ Partial Public Class certificados
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="codigospostales"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="codigospostales")>
 Partial Public Class codigospostales
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idCodigoPostal As Integer
         Get
             Return _idCodigoPostal
@@ -1025,7 +871,7 @@ Partial Public Class codigospostales
     End Property
     Private _idCodigoPostal As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CodigoPostal As String
         Get
             Return _CodigoPostal
@@ -1036,7 +882,7 @@ Partial Public Class codigospostales
     End Property
     Private _CodigoPostal As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idMunicipio As Integer
         Get
             Return _idMunicipio
@@ -1047,7 +893,7 @@ Partial Public Class codigospostales
     End Property
     Private _idMunicipio As Integer
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_codigospostales_idMunicipio", "municipios")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_codigospostales_idMunicipio", "municipios")>
     Public Property municipios As municipios
         Get
             Return Relaciones(Me).GetRelatedReference(Of municipios)("gestioncacoaModel.FK_codigospostales_idMunicipio", "municipios").Value
@@ -1057,23 +903,13 @@ Partial Public Class codigospostales
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property municipiosReference As EntityReference(Of municipios)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of municipios)("gestioncacoaModel.FK_codigospostales_idMunicipio", "municipios")
-        End Get
-        Set(value As EntityReference(Of municipios))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of municipios)("gestioncacoaModel.FK_codigospostales_idMunicipio", "municipios", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="componentesentidades"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="componentesentidades")>
 Partial Public Class componentesentidades
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idComponente As Integer
         Get
             Return _idComponente
@@ -1084,7 +920,7 @@ Partial Public Class componentesentidades
     End Property
     Private _idComponente As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idEntidad As Integer
         Get
             Return _idEntidad
@@ -1095,7 +931,7 @@ Partial Public Class componentesentidades
     End Property
     Private _idEntidad As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Nombre As String
         Get
             Return _Nombre
@@ -1106,7 +942,7 @@ Partial Public Class componentesentidades
     End Property
     Private _Nombre As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CorreoElectronico As String
         Get
             Return _CorreoElectronico
@@ -1117,7 +953,7 @@ Partial Public Class componentesentidades
     End Property
     Private _CorreoElectronico As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaBaja As Date?
         Get
             Return _FechaBaja
@@ -1130,11 +966,11 @@ Partial Public Class componentesentidades
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="correos"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="correos")>
 Partial Public Class correos
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idCorreo As Integer
         Get
             Return _idCorreo
@@ -1145,7 +981,7 @@ Partial Public Class correos
     End Property
     Private _idCorreo As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCuenta As Integer?
         Get
             Return _idCuenta
@@ -1156,7 +992,7 @@ Partial Public Class correos
     End Property
     Private _idCuenta As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idFichero As Integer?
         Get
             Return _idFichero
@@ -1167,7 +1003,7 @@ Partial Public Class correos
     End Property
     Private _idFichero As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Remitente As String
         Get
             Return _Remitente
@@ -1178,7 +1014,7 @@ Partial Public Class correos
     End Property
     Private _Remitente As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property DireccionRespuesta As String
         Get
             Return _DireccionRespuesta
@@ -1189,7 +1025,7 @@ Partial Public Class correos
     End Property
     Private _DireccionRespuesta As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Destinatario As String
         Get
             Return _Destinatario
@@ -1200,7 +1036,7 @@ Partial Public Class correos
     End Property
     Private _Destinatario As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CopiaOculta As String
         Get
             Return _CopiaOculta
@@ -1211,7 +1047,7 @@ Partial Public Class correos
     End Property
     Private _CopiaOculta As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Asunto As String
         Get
             Return _Asunto
@@ -1222,7 +1058,7 @@ Partial Public Class correos
     End Property
     Private _Asunto As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Cuerpo As String
         Get
             Return _Cuerpo
@@ -1233,7 +1069,7 @@ Partial Public Class correos
     End Property
     Private _Cuerpo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaCreacion As Date
         Get
             Return _FechaCreacion
@@ -1244,7 +1080,7 @@ Partial Public Class correos
     End Property
     Private _FechaCreacion As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaEnvio As Date?
         Get
             Return _FechaEnvio
@@ -1255,7 +1091,7 @@ Partial Public Class correos
     End Property
     Private _FechaEnvio As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idCorreo", "destinatariosregent")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idCorreo", "destinatariosregent")>
     Public Property destinatariosregent As EntityCollection(Of destinatariosregent)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of destinatariosregent)("gestioncacoaModel.FK_destinatariosregent_idCorreo", "destinatariosregent")
@@ -1265,7 +1101,7 @@ Partial Public Class correos
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idCorreo", "registrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idCorreo", "registrosalida")>
     Public Property registrosalida As EntityCollection(Of registrosalida)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of registrosalida)("gestioncacoaModel.FK_registrosalida_idCorreo", "registrosalida")
@@ -1275,7 +1111,7 @@ Partial Public Class correos
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_correos_idFichero", "ficheros")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_correos_idFichero", "ficheros")>
     Public Property ficheros As ficheros
         Get
             Return Relaciones(Me).GetRelatedReference(Of ficheros)("gestioncacoaModel.FK_correos_idFichero", "ficheros").Value
@@ -1285,23 +1121,13 @@ Partial Public Class correos
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property ficherosReference As EntityReference(Of ficheros)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of ficheros)("gestioncacoaModel.FK_correos_idFichero", "ficheros")
-        End Get
-        Set(value As EntityReference(Of ficheros))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of ficheros)("gestioncacoaModel.FK_correos_idFichero", "ficheros", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="cuentascorreo"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="cuentascorreo")>
 Partial Public Class cuentascorreo
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idCuenta As Integer
         Get
             Return _idCuenta
@@ -1312,7 +1138,7 @@ Partial Public Class cuentascorreo
     End Property
     Private _idCuenta As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Codigo As String
         Get
             Return _Codigo
@@ -1323,7 +1149,7 @@ Partial Public Class cuentascorreo
     End Property
     Private _Codigo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CuentaCorreo As String
         Get
             Return _CuentaCorreo
@@ -1334,7 +1160,7 @@ Partial Public Class cuentascorreo
     End Property
     Private _CuentaCorreo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Remitente As String
         Get
             Return _Remitente
@@ -1347,11 +1173,11 @@ Partial Public Class cuentascorreo
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariosregent"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariosregent")>
 Partial Public Class destinatariosregent
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idDestinatario As Integer
         Get
             Return _idDestinatario
@@ -1362,7 +1188,7 @@ Partial Public Class destinatariosregent
     End Property
     Private _idDestinatario As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idRegistroEntrada As Integer
         Get
             Return _idRegistroEntrada
@@ -1373,7 +1199,7 @@ Partial Public Class destinatariosregent
     End Property
     Private _idRegistroEntrada As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idPersona As Integer
         Get
             Return _idPersona
@@ -1384,7 +1210,7 @@ Partial Public Class destinatariosregent
     End Property
     Private _idPersona As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CorreoElectronico As String
         Get
             Return _CorreoElectronico
@@ -1395,7 +1221,7 @@ Partial Public Class destinatariosregent
     End Property
     Private _CorreoElectronico As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaVisto As Date?
         Get
             Return _FechaVisto
@@ -1406,7 +1232,7 @@ Partial Public Class destinatariosregent
     End Property
     Private _FechaVisto As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCorreo As Integer?
         Get
             Return _idCorreo
@@ -1417,7 +1243,7 @@ Partial Public Class destinatariosregent
     End Property
     Private _idCorreo As Integer?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idRegistroEntrada", "registroentrada")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idRegistroEntrada", "registroentrada")>
     Public Property registroentrada As registroentrada
         Get
             Return Relaciones(Me).GetRelatedReference(Of registroentrada)("gestioncacoaModel.FK_destinatariosregent_idRegistroEntrada", "registroentrada").Value
@@ -1427,17 +1253,7 @@ Partial Public Class destinatariosregent
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property registroentradaReference As EntityReference(Of registroentrada)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of registroentrada)("gestioncacoaModel.FK_destinatariosregent_idRegistroEntrada", "registroentrada")
-        End Get
-        Set(value As EntityReference(Of registroentrada))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of registroentrada)("gestioncacoaModel.FK_destinatariosregent_idRegistroEntrada", "registroentrada", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idPersona", "personas")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idPersona", "personas")>
     Public Property personas As personas
         Get
             Return Relaciones(Me).GetRelatedReference(Of personas)("gestioncacoaModel.FK_destinatariosregent_idPersona", "personas").Value
@@ -1447,17 +1263,7 @@ Partial Public Class destinatariosregent
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property personasReference As EntityReference(Of personas)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of personas)("gestioncacoaModel.FK_destinatariosregent_idPersona", "personas")
-        End Get
-        Set(value As EntityReference(Of personas))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of personas)("gestioncacoaModel.FK_destinatariosregent_idPersona", "personas", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idCorreo", "correos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idCorreo", "correos")>
     Public Property correos As correos
         Get
             Return Relaciones(Me).GetRelatedReference(Of correos)("gestioncacoaModel.FK_destinatariosregent_idCorreo", "correos").Value
@@ -1467,23 +1273,13 @@ Partial Public Class destinatariosregent
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property correosReference As EntityReference(Of correos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of correos)("gestioncacoaModel.FK_destinatariosregent_idCorreo", "correos")
-        End Get
-        Set(value As EntityReference(Of correos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of correos)("gestioncacoaModel.FK_destinatariosregent_idCorreo", "correos", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariosregistrosalida"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariosregistrosalida")>
 Partial Public Class destinatariosregistrosalida
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idDestinatario As Integer
         Get
             Return _idDestinatario
@@ -1494,7 +1290,7 @@ Partial Public Class destinatariosregistrosalida
     End Property
     Private _idDestinatario As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idRegistroSalida As Integer
         Get
             Return _idRegistroSalida
@@ -1505,7 +1301,7 @@ Partial Public Class destinatariosregistrosalida
     End Property
     Private _idRegistroSalida As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idComunicante As Integer
         Get
             Return _idComunicante
@@ -1516,7 +1312,7 @@ Partial Public Class destinatariosregistrosalida
     End Property
     Private _idComunicante As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idDepartamentoOPersona As Integer?
         Get
             Return _idDepartamentoOPersona
@@ -1527,7 +1323,7 @@ Partial Public Class destinatariosregistrosalida
     End Property
     Private _idDepartamentoOPersona As Integer?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idRegistroSalida", "registrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idRegistroSalida", "registrosalida")>
     Public Property registrosalida As registrosalida
         Get
             Return Relaciones(Me).GetRelatedReference(Of registrosalida)("gestioncacoaModel.FK_destinatariosregistrosalida_idRegistroSalida", "registrosalida").Value
@@ -1537,17 +1333,7 @@ Partial Public Class destinatariosregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property registrosalidaReference As EntityReference(Of registrosalida)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of registrosalida)("gestioncacoaModel.FK_destinatariosregistrosalida_idRegistroSalida", "registrosalida")
-        End Get
-        Set(value As EntityReference(Of registrosalida))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of registrosalida)("gestioncacoaModel.FK_destinatariosregistrosalida_idRegistroSalida", "registrosalida", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idComunicante", "entidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idComunicante", "entidades")>
     Public Property entidades As entidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_destinatariosregistrosalida_idComunicante", "entidades").Value
@@ -1557,17 +1343,7 @@ Partial Public Class destinatariosregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property entidadesReference As EntityReference(Of entidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_destinatariosregistrosalida_idComunicante", "entidades")
-        End Get
-        Set(value As EntityReference(Of entidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of entidades)("gestioncacoaModel.FK_destinatariosregistrosalida_idComunicante", "entidades", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idDepartamentoOPersona", "componentesentidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idDepartamentoOPersona", "componentesentidades")>
     Public Property componentesentidades As componentesentidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_destinatariosregistrosalida_idDepartamentoOPersona", "componentesentidades").Value
@@ -1577,23 +1353,13 @@ Partial Public Class destinatariosregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property componentesentidadesReference As EntityReference(Of componentesentidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_destinatariosregistrosalida_idDepartamentoOPersona", "componentesentidades")
-        End Get
-        Set(value As EntityReference(Of componentesentidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_destinatariosregistrosalida_idDepartamentoOPersona", "componentesentidades", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariostiporegent"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariostiporegent")>
 Partial Public Class destinatariostiporegent
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idDestinatario As Integer
         Get
             Return _idDestinatario
@@ -1604,7 +1370,7 @@ Partial Public Class destinatariostiporegent
     End Property
     Private _idDestinatario As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idTipoRegistroEntrada As Integer
         Get
             Return _idTipoRegistroEntrada
@@ -1615,7 +1381,7 @@ Partial Public Class destinatariostiporegent
     End Property
     Private _idTipoRegistroEntrada As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idPersona As Integer
         Get
             Return _idPersona
@@ -1626,7 +1392,7 @@ Partial Public Class destinatariostiporegent
     End Property
     Private _idPersona As Integer
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiporegent_idPersona", "personas")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiporegent_idPersona", "personas")>
     Public Property personas As personas
         Get
             Return Relaciones(Me).GetRelatedReference(Of personas)("gestioncacoaModel.FK_destinatariostiporegent_idPersona", "personas").Value
@@ -1636,23 +1402,13 @@ Partial Public Class destinatariostiporegent
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property personasReference As EntityReference(Of personas)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of personas)("gestioncacoaModel.FK_destinatariostiporegent_idPersona", "personas")
-        End Get
-        Set(value As EntityReference(Of personas))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of personas)("gestioncacoaModel.FK_destinatariostiporegent_idPersona", "personas", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariostiposregistrosalida"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="destinatariostiposregistrosalida")>
 Partial Public Class destinatariostiposregistrosalida
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idDestinatario As Integer
         Get
             Return _idDestinatario
@@ -1663,7 +1419,7 @@ Partial Public Class destinatariostiposregistrosalida
     End Property
     Private _idDestinatario As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idTipoRegistroSalida As Integer
         Get
             Return _idTipoRegistroSalida
@@ -1674,7 +1430,7 @@ Partial Public Class destinatariostiposregistrosalida
     End Property
     Private _idTipoRegistroSalida As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idComunicante As Integer
         Get
             Return _idComunicante
@@ -1685,7 +1441,7 @@ Partial Public Class destinatariostiposregistrosalida
     End Property
     Private _idComunicante As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idDepartamentoOPersona As Integer?
         Get
             Return _idDepartamentoOPersona
@@ -1696,7 +1452,7 @@ Partial Public Class destinatariostiposregistrosalida
     End Property
     Private _idDepartamentoOPersona As Integer?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiposregistrosalida_idComunicante", "entidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiposregistrosalida_idComunicante", "entidades")>
     Public Property entidades As entidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_destinatariostiposregistrosalida_idComunicante", "entidades").Value
@@ -1706,17 +1462,7 @@ Partial Public Class destinatariostiposregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property entidadesReference As EntityReference(Of entidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_destinatariostiposregistrosalida_idComunicante", "entidades")
-        End Get
-        Set(value As EntityReference(Of entidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of entidades)("gestioncacoaModel.FK_destinatariostiposregistrosalida_idComunicante", "entidades", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiposregistrosalida_idDepartamentoOPersona", "componentesentidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiposregistrosalida_idDepartamentoOPersona", "componentesentidades")>
     Public Property componentesentidades As componentesentidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_destinatariostiposregistrosalida_idDepartamentoOPersona", "componentesentidades").Value
@@ -1726,23 +1472,13 @@ Partial Public Class destinatariostiposregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property componentesentidadesReference As EntityReference(Of componentesentidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_destinatariostiposregistrosalida_idDepartamentoOPersona", "componentesentidades")
-        End Get
-        Set(value As EntityReference(Of componentesentidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_destinatariostiposregistrosalida_idDepartamentoOPersona", "componentesentidades", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="entidades"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="entidades")>
 Partial Public Class entidades
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idEntidad As Integer
         Get
             Return _idEntidad
@@ -1753,7 +1489,7 @@ Partial Public Class entidades
     End Property
     Private _idEntidad As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property RazonSocial As String
         Get
             Return _RazonSocial
@@ -1764,7 +1500,7 @@ Partial Public Class entidades
     End Property
     Private _RazonSocial As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CIF As String
         Get
             Return _CIF
@@ -1775,7 +1511,7 @@ Partial Public Class entidades
     End Property
     Private _CIF As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CIFRepresentante As String
         Get
             Return _CIFRepresentante
@@ -1786,7 +1522,7 @@ Partial Public Class entidades
     End Property
     Private _CIFRepresentante As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Domicilio As String
         Get
             Return _Domicilio
@@ -1797,7 +1533,7 @@ Partial Public Class entidades
     End Property
     Private _Domicilio As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idTipoDomicilio As Integer?
         Get
             Return _idTipoDomicilio
@@ -1808,7 +1544,7 @@ Partial Public Class entidades
     End Property
     Private _idTipoDomicilio As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CodigoPostal As String
         Get
             Return _CodigoPostal
@@ -1819,7 +1555,7 @@ Partial Public Class entidades
     End Property
     Private _CodigoPostal As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Poblacion As String
         Get
             Return _Poblacion
@@ -1830,7 +1566,7 @@ Partial Public Class entidades
     End Property
     Private _Poblacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Provincia As String
         Get
             Return _Provincia
@@ -1841,7 +1577,7 @@ Partial Public Class entidades
     End Property
     Private _Provincia As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Telefono1 As String
         Get
             Return _Telefono1
@@ -1852,7 +1588,7 @@ Partial Public Class entidades
     End Property
     Private _Telefono1 As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Email As String
         Get
             Return _Email
@@ -1863,7 +1599,7 @@ Partial Public Class entidades
     End Property
     Private _Email As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaBaja As Date?
         Get
             Return _FechaBaja
@@ -1874,7 +1610,7 @@ Partial Public Class entidades
     End Property
     Private _FechaBaja As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idComunicante", "remitentesregistroentrada")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idComunicante", "remitentesregistroentrada")>
     Public Property registrosentrada As EntityCollection(Of remitentesregistroentrada)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of remitentesregistroentrada)("gestioncacoaModel.FK_remitentesregistroentrada_idComunicante", "remitentesregistroentrada")
@@ -1884,7 +1620,7 @@ Partial Public Class entidades
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idComunicante", "destinatariosregistrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idComunicante", "destinatariosregistrosalida")>
     Public Property registrossalida As EntityCollection(Of destinatariosregistrosalida)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of destinatariosregistrosalida)("gestioncacoaModel.FK_destinatariosregistrosalida_idComunicante", "destinatariosregistrosalida")
@@ -1894,7 +1630,7 @@ Partial Public Class entidades
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_componentesentidades_idEntidad", "componentesentidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_componentesentidades_idEntidad", "componentesentidades")>
     Public Property componentesentidades As EntityCollection(Of componentesentidades)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of componentesentidades)("gestioncacoaModel.FK_componentesentidades_idEntidad", "componentesentidades")
@@ -1906,11 +1642,11 @@ Partial Public Class entidades
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="enumeraciones"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="enumeraciones")>
 Partial Public Class enumeraciones
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idEnumeracion As Integer
         Get
             Return _idEnumeracion
@@ -1921,7 +1657,7 @@ Partial Public Class enumeraciones
     End Property
     Private _idEnumeracion As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idGrupoEnumeracion As Integer
         Get
             Return _idGrupoEnumeracion
@@ -1932,7 +1668,7 @@ Partial Public Class enumeraciones
     End Property
     Private _idGrupoEnumeracion As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Codigo As String
         Get
             Return _Codigo
@@ -1943,7 +1679,7 @@ Partial Public Class enumeraciones
     End Property
     Private _Codigo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ValorAlfabetico1 As String
         Get
             Return _ValorAlfabetico1
@@ -1954,7 +1690,7 @@ Partial Public Class enumeraciones
     End Property
     Private _ValorAlfabetico1 As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ValorAlfabeticoLargo As String
         Get
             Return _ValorAlfabeticoLargo
@@ -1965,7 +1701,7 @@ Partial Public Class enumeraciones
     End Property
     Private _ValorAlfabeticoLargo As String
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_enumeraciones_idGrupoEnumeracion", "gruposenumeraciones")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_enumeraciones_idGrupoEnumeracion", "gruposenumeraciones")>
     Public Property gruposenumeraciones As gruposenumeraciones
         Get
             Return Relaciones(Me).GetRelatedReference(Of gruposenumeraciones)("gestioncacoaModel.FK_enumeraciones_idGrupoEnumeracion", "gruposenumeraciones").Value
@@ -1975,23 +1711,13 @@ Partial Public Class enumeraciones
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property gruposenumeracionesReference As EntityReference(Of gruposenumeraciones)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of gruposenumeraciones)("gestioncacoaModel.FK_enumeraciones_idGrupoEnumeracion", "gruposenumeraciones")
-        End Get
-        Set(value As EntityReference(Of gruposenumeraciones))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of gruposenumeraciones)("gestioncacoaModel.FK_enumeraciones_idGrupoEnumeracion", "gruposenumeraciones", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="ficheros"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="ficheros")>
 Partial Public Class ficheros
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idFichero As Integer
         Get
             Return _idFichero
@@ -2002,7 +1728,7 @@ Partial Public Class ficheros
     End Property
     Private _idFichero As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idTipo As Integer
         Get
             Return _idTipo
@@ -2013,7 +1739,7 @@ Partial Public Class ficheros
     End Property
     Private _idTipo As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NombreFichero As String
         Get
             Return _NombreFichero
@@ -2024,7 +1750,7 @@ Partial Public Class ficheros
     End Property
     Private _NombreFichero As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -2035,7 +1761,7 @@ Partial Public Class ficheros
     End Property
     Private _Descripcion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaCreacion As Date
         Get
             Return _FechaCreacion
@@ -2046,7 +1772,7 @@ Partial Public Class ficheros
     End Property
     Private _FechaCreacion As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Fichero As Byte()
         Get
             Return StructuralObject.GetValidValue(_Fichero)
@@ -2059,11 +1785,11 @@ Partial Public Class ficheros
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="ficherosconfiguracion"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="ficherosconfiguracion")>
 Partial Public Class ficherosconfiguracion
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idFicheroConfiguracion As Integer
         Get
             Return _idFicheroConfiguracion
@@ -2074,7 +1800,7 @@ Partial Public Class ficherosconfiguracion
     End Property
     Private _idFicheroConfiguracion As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Codigo As String
         Get
             Return _Codigo
@@ -2085,7 +1811,7 @@ Partial Public Class ficherosconfiguracion
     End Property
     Private _Codigo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Tipo As String
         Get
             Return _Tipo
@@ -2096,7 +1822,7 @@ Partial Public Class ficherosconfiguracion
     End Property
     Private _Tipo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idUsuario As Integer?
         Get
             Return _idUsuario
@@ -2107,7 +1833,7 @@ Partial Public Class ficherosconfiguracion
     End Property
     Private _idUsuario As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -2118,7 +1844,7 @@ Partial Public Class ficherosconfiguracion
     End Property
     Private _Descripcion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Configuracion As Byte()
         Get
             Return StructuralObject.GetValidValue(_Configuracion)
@@ -2131,11 +1857,11 @@ Partial Public Class ficherosconfiguracion
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="firmantesregistro"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="firmantesregistro")>
 Partial Public Class firmantesregistro
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idFirmante As Integer
         Get
             Return _idFirmante
@@ -2146,7 +1872,7 @@ Partial Public Class firmantesregistro
     End Property
     Private _idFirmante As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idPersona As Integer
         Get
             Return _idPersona
@@ -2157,7 +1883,7 @@ Partial Public Class firmantesregistro
     End Property
     Private _idPersona As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ApellidosNombre As String
         Get
             Return _ApellidosNombre
@@ -2168,7 +1894,7 @@ Partial Public Class firmantesregistro
     End Property
     Private _ApellidosNombre As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCuenta As Integer?
         Get
             Return _idCuenta
@@ -2179,7 +1905,7 @@ Partial Public Class firmantesregistro
     End Property
     Private _idCuenta As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Cargo As String
         Get
             Return _Cargo
@@ -2190,7 +1916,7 @@ Partial Public Class firmantesregistro
     End Property
     Private _Cargo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaBaja As Date?
         Get
             Return _FechaBaja
@@ -2201,7 +1927,7 @@ Partial Public Class firmantesregistro
     End Property
     Private _FechaBaja As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_firmantesregistro_idPersona", "personas")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_firmantesregistro_idPersona", "personas")>
     Public Property personas As personas
         Get
             Return Relaciones(Me).GetRelatedReference(Of personas)("gestioncacoaModel.FK_firmantesregistro_idPersona", "personas").Value
@@ -2211,23 +1937,13 @@ Partial Public Class firmantesregistro
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property personasReference As EntityReference(Of personas)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of personas)("gestioncacoaModel.FK_firmantesregistro_idPersona", "personas")
-        End Get
-        Set(value As EntityReference(Of personas))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of personas)("gestioncacoaModel.FK_firmantesregistro_idPersona", "personas", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="gruposenumeraciones"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="gruposenumeraciones")>
 Partial Public Class gruposenumeraciones
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idGrupoEnumeracion As Integer
         Get
             Return _idGrupoEnumeracion
@@ -2238,7 +1954,7 @@ Partial Public Class gruposenumeraciones
     End Property
     Private _idGrupoEnumeracion As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Grupo As String
         Get
             Return _Grupo
@@ -2249,7 +1965,7 @@ Partial Public Class gruposenumeraciones
     End Property
     Private _Grupo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -2260,7 +1976,7 @@ Partial Public Class gruposenumeraciones
     End Property
     Private _Descripcion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property Oculto As Boolean
         Get
             Return _Oculto
@@ -2271,7 +1987,7 @@ Partial Public Class gruposenumeraciones
     End Property
     Private _Oculto As Boolean
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_enumeraciones_idGrupoEnumeracion", "enumeraciones")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_enumeraciones_idGrupoEnumeracion", "enumeraciones")>
     Public Property enumeraciones As EntityCollection(Of enumeraciones)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of enumeraciones)("gestioncacoaModel.FK_enumeraciones_idGrupoEnumeracion", "enumeraciones")
@@ -2283,11 +1999,11 @@ Partial Public Class gruposenumeraciones
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="gruposmenus"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="gruposmenus")>
 Partial Public Class gruposmenus
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idGrupoMenu As Integer
         Get
             Return _idGrupoMenu
@@ -2298,7 +2014,7 @@ Partial Public Class gruposmenus
     End Property
     Private _idGrupoMenu As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -2311,11 +2027,11 @@ Partial Public Class gruposmenus
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="gruposusuarios"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="gruposusuarios")>
 Partial Public Class gruposusuarios
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idGrupo As Integer
         Get
             Return _idGrupo
@@ -2326,7 +2042,7 @@ Partial Public Class gruposusuarios
     End Property
     Private _idGrupo As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -2337,7 +2053,7 @@ Partial Public Class gruposusuarios
     End Property
     Private _Descripcion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idGrupoMenu As Integer?
         Get
             Return _idGrupoMenu
@@ -2348,7 +2064,7 @@ Partial Public Class gruposusuarios
     End Property
     Private _idGrupoMenu As Integer?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_usuarios_idGrupo", "usuarios")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_usuarios_idGrupo", "usuarios")>
     Public Property usuarios As EntityCollection(Of usuarios)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of usuarios)("gestioncacoaModel.FK_usuarios_idGrupo", "usuarios")
@@ -2360,11 +2076,11 @@ Partial Public Class gruposusuarios
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="logs"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="logs")>
 Partial Public Class logs
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idLog As Integer
         Get
             Return _idLog
@@ -2375,7 +2091,7 @@ Partial Public Class logs
     End Property
     Private _idLog As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Aplicacion As String
         Get
             Return _Aplicacion
@@ -2386,7 +2102,7 @@ Partial Public Class logs
     End Property
     Private _Aplicacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property id As Integer
         Get
             Return _id
@@ -2397,7 +2113,7 @@ Partial Public Class logs
     End Property
     Private _id As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idRelacionado As Integer?
         Get
             Return _idRelacionado
@@ -2408,7 +2124,7 @@ Partial Public Class logs
     End Property
     Private _idRelacionado As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Accion As String
         Get
             Return _Accion
@@ -2419,7 +2135,7 @@ Partial Public Class logs
     End Property
     Private _Accion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaAccion As Date
         Get
             Return _FechaAccion
@@ -2430,7 +2146,7 @@ Partial Public Class logs
     End Property
     Private _FechaAccion As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idUsuarioAccion As Integer?
         Get
             Return _idUsuarioAccion
@@ -2441,7 +2157,7 @@ Partial Public Class logs
     End Property
     Private _idUsuarioAccion As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ip As String
         Get
             Return _ip
@@ -2452,7 +2168,7 @@ Partial Public Class logs
     End Property
     Private _ip As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property LogXML As String
         Get
             Return _LogXML
@@ -2465,11 +2181,11 @@ Partial Public Class logs
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="municipios"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="municipios")>
 Partial Public Class municipios
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idMunicipio As Integer
         Get
             Return _idMunicipio
@@ -2480,7 +2196,7 @@ Partial Public Class municipios
     End Property
     Private _idMunicipio As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idProvincia As Integer
         Get
             Return _idProvincia
@@ -2491,7 +2207,7 @@ Partial Public Class municipios
     End Property
     Private _idProvincia As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CodigoMunicipio As String
         Get
             Return _CodigoMunicipio
@@ -2502,7 +2218,7 @@ Partial Public Class municipios
     End Property
     Private _CodigoMunicipio As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Nombre As String
         Get
             Return _Nombre
@@ -2513,7 +2229,7 @@ Partial Public Class municipios
     End Property
     Private _Nombre As String
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_municipios_idProvincia", "provincias")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_municipios_idProvincia", "provincias")>
     Public Property provincias As provincias
         Get
             Return Relaciones(Me).GetRelatedReference(Of provincias)("gestioncacoaModel.FK_municipios_idProvincia", "provincias").Value
@@ -2523,23 +2239,13 @@ Partial Public Class municipios
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property provinciasReference As EntityReference(Of provincias)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of provincias)("gestioncacoaModel.FK_municipios_idProvincia", "provincias")
-        End Get
-        Set(value As EntityReference(Of provincias))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of provincias)("gestioncacoaModel.FK_municipios_idProvincia", "provincias", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="organos"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="organos")>
 Partial Public Class organos
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idOrgano As Integer
         Get
             Return _idOrgano
@@ -2550,7 +2256,7 @@ Partial Public Class organos
     End Property
     Private _idOrgano As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Codigo As String
         Get
             Return _Codigo
@@ -2561,7 +2267,7 @@ Partial Public Class organos
     End Property
     Private _Codigo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Nombre As String
         Get
             Return _Nombre
@@ -2572,7 +2278,7 @@ Partial Public Class organos
     End Property
     Private _Nombre As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCuenta As Integer?
         Get
             Return _idCuenta
@@ -2583,7 +2289,7 @@ Partial Public Class organos
     End Property
     Private _idCuenta As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaInicioRegistro As Date?
         Get
             Return _FechaInicioRegistro
@@ -2594,7 +2300,7 @@ Partial Public Class organos
     End Property
     Private _FechaInicioRegistro As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaBaja As Date?
         Get
             Return _FechaBaja
@@ -2605,7 +2311,7 @@ Partial Public Class organos
     End Property
     Private _FechaBaja As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_organos_idCuenta", "cuentascorreo")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_organos_idCuenta", "cuentascorreo")>
     Public Property cuentascorreo As cuentascorreo
         Get
             Return Relaciones(Me).GetRelatedReference(Of cuentascorreo)("gestioncacoaModel.FK_organos_idCuenta", "cuentascorreo").Value
@@ -2615,23 +2321,13 @@ Partial Public Class organos
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property cuentascorreoReference As EntityReference(Of cuentascorreo)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of cuentascorreo)("gestioncacoaModel.FK_organos_idCuenta", "cuentascorreo")
-        End Get
-        Set(value As EntityReference(Of cuentascorreo))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of cuentascorreo)("gestioncacoaModel.FK_organos_idCuenta", "cuentascorreo", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="palabrasenpdf"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="palabrasenpdf")>
 Partial Public Class palabrasenpdf
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idPalabra As Integer
         Get
             Return _idPalabra
@@ -2642,7 +2338,7 @@ Partial Public Class palabrasenpdf
     End Property
     Private _idPalabra As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property Aplicacion As Integer
         Get
             Return _Aplicacion
@@ -2653,7 +2349,7 @@ Partial Public Class palabrasenpdf
     End Property
     Private _Aplicacion As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idAplicacion As Integer?
         Get
             Return _idAplicacion
@@ -2664,7 +2360,7 @@ Partial Public Class palabrasenpdf
     End Property
     Private _idAplicacion As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Palabra As String
         Get
             Return _Palabra
@@ -2679,11 +2375,11 @@ End Class
 
 ' Not in namespace bdBELTERIA itself: there a bare Permisos in a file that imports bdBELTERIA and tsWPF would be ambiguous (EF4 maps no nested types, so a module cannot hold it).
 Namespace Seguridad
-    <EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="permisos"), Serializable, DataContract(IsReference:=True)>
+    <EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="permisos")>
     Partial Public Class permisos
         Inherits EntityObject
 
-        <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+        <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
         Public Property idPermiso As Integer
             Get
                 Return _idPermiso
@@ -2694,7 +2390,7 @@ Namespace Seguridad
         End Property
         Private _idPermiso As Integer
 
-        <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+        <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
         Public Property CodigoPermiso As String
             Get
                 Return _CodigoPermiso
@@ -2705,7 +2401,7 @@ Namespace Seguridad
         End Property
         Private _CodigoPermiso As String
 
-        <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+        <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
         Public Property idTipo As Integer?
             Get
                 Return _idTipo
@@ -2716,7 +2412,7 @@ Namespace Seguridad
         End Property
         Private _idTipo As Integer?
 
-        <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesgrupos_idPermiso", "autorizacionesgrupos")>
+        <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesgrupos_idPermiso", "autorizacionesgrupos")>
         Public Property autorizacionesgrupos As EntityCollection(Of autorizacionesgrupos)
             Get
                 Return Relaciones(Me).GetRelatedCollection(Of autorizacionesgrupos)("gestioncacoaModel.FK_autorizacionesgrupos_idPermiso", "autorizacionesgrupos")
@@ -2726,7 +2422,7 @@ Namespace Seguridad
             End Set
         End Property
 
-        <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesusuarios_idPermiso", "autorizacionesusuarios")>
+        <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_autorizacionesusuarios_idPermiso", "autorizacionesusuarios")>
         Public Property autorizacionesusuarios As EntityCollection(Of autorizacionesusuarios)
             Get
                 Return Relaciones(Me).GetRelatedCollection(Of autorizacionesusuarios)("gestioncacoaModel.FK_autorizacionesusuarios_idPermiso", "autorizacionesusuarios")
@@ -2740,11 +2436,11 @@ Namespace Seguridad
 
 End Namespace
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="personas"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="personas")>
 Partial Public Class personas
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idPersona As Integer
         Get
             Return _idPersona
@@ -2755,7 +2451,7 @@ Partial Public Class personas
     End Property
     Private _idPersona As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Nombre As String
         Get
             Return _Nombre
@@ -2766,7 +2462,7 @@ Partial Public Class personas
     End Property
     Private _Nombre As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Apellidos As String
         Get
             Return _Apellidos
@@ -2777,7 +2473,7 @@ Partial Public Class personas
     End Property
     Private _Apellidos As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ApellidosNombre As String
         Get
             Return _ApellidosNombre
@@ -2788,7 +2484,7 @@ Partial Public Class personas
     End Property
     Private _ApellidosNombre As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property TipoDocumento As Integer?
         Get
             Return _TipoDocumento
@@ -2799,7 +2495,7 @@ Partial Public Class personas
     End Property
     Private _TipoDocumento As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property DocumentoIdentidad As String
         Get
             Return _DocumentoIdentidad
@@ -2810,7 +2506,7 @@ Partial Public Class personas
     End Property
     Private _DocumentoIdentidad As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CorreoElectronico As String
         Get
             Return _CorreoElectronico
@@ -2821,7 +2517,7 @@ Partial Public Class personas
     End Property
     Private _CorreoElectronico As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idOrgano As Integer?
         Get
             Return _idOrgano
@@ -2832,7 +2528,7 @@ Partial Public Class personas
     End Property
     Private _idOrgano As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idUsuario As Integer?
         Get
             Return _idUsuario
@@ -2843,7 +2539,7 @@ Partial Public Class personas
     End Property
     Private _idUsuario As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property AccesoAlPrograma As Boolean
         Get
             Return _AccesoAlPrograma
@@ -2854,7 +2550,7 @@ Partial Public Class personas
     End Property
     Private _AccesoAlPrograma As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property ReceptorRegistroEntrada As Boolean
         Get
             Return _ReceptorRegistroEntrada
@@ -2865,7 +2561,7 @@ Partial Public Class personas
     End Property
     Private _ReceptorRegistroEntrada As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property Habitual As Boolean
         Get
             Return _Habitual
@@ -2876,7 +2572,7 @@ Partial Public Class personas
     End Property
     Private _Habitual As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaAlta As Date
         Get
             Return _FechaAlta
@@ -2887,7 +2583,7 @@ Partial Public Class personas
     End Property
     Private _FechaAlta As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaBaja As Date?
         Get
             Return _FechaBaja
@@ -2898,7 +2594,7 @@ Partial Public Class personas
     End Property
     Private _FechaBaja As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_personas_idUsuario", "usuarios")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_personas_idUsuario", "usuarios")>
     Public Property usuarios As usuarios
         Get
             Return Relaciones(Me).GetRelatedReference(Of usuarios)("gestioncacoaModel.FK_personas_idUsuario", "usuarios").Value
@@ -2908,17 +2604,7 @@ Partial Public Class personas
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property usuariosReference As EntityReference(Of usuarios)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of usuarios)("gestioncacoaModel.FK_personas_idUsuario", "usuarios")
-        End Get
-        Set(value As EntityReference(Of usuarios))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of usuarios)("gestioncacoaModel.FK_personas_idUsuario", "usuarios", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_firmantesregistro_idPersona", "firmantesregistro")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_firmantesregistro_idPersona", "firmantesregistro")>
     Public Property firmantesregistro As EntityCollection(Of firmantesregistro)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of firmantesregistro)("gestioncacoaModel.FK_firmantesregistro_idPersona", "firmantesregistro")
@@ -2928,7 +2614,7 @@ Partial Public Class personas
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_certificados_idPersona", "certificados")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_certificados_idPersona", "certificados")>
     Public Property certificados As EntityCollection(Of certificados)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of certificados)("gestioncacoaModel.FK_certificados_idPersona", "certificados")
@@ -2940,11 +2626,11 @@ Partial Public Class personas
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="plantillas"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="plantillas")>
 Partial Public Class plantillas
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idPlantilla As Integer
         Get
             Return _idPlantilla
@@ -2955,7 +2641,7 @@ Partial Public Class plantillas
     End Property
     Private _idPlantilla As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Codigo As String
         Get
             Return _Codigo
@@ -2966,7 +2652,7 @@ Partial Public Class plantillas
     End Property
     Private _Codigo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -2977,7 +2663,7 @@ Partial Public Class plantillas
     End Property
     Private _Descripcion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idGrupo As Integer?
         Get
             Return _idGrupo
@@ -2988,7 +2674,7 @@ Partial Public Class plantillas
     End Property
     Private _idGrupo As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idPermiso As Integer?
         Get
             Return _idPermiso
@@ -2999,7 +2685,7 @@ Partial Public Class plantillas
     End Property
     Private _idPermiso As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idFichero As Integer?
         Get
             Return _idFichero
@@ -3010,7 +2696,7 @@ Partial Public Class plantillas
     End Property
     Private _idFichero As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property TipoListado As Boolean
         Get
             Return _TipoListado
@@ -3021,7 +2707,7 @@ Partial Public Class plantillas
     End Property
     Private _TipoListado As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property Oculta As Boolean
         Get
             Return _Oculta
@@ -3032,7 +2718,7 @@ Partial Public Class plantillas
     End Property
     Private _Oculta As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Observaciones As String
         Get
             Return _Observaciones
@@ -3043,7 +2729,7 @@ Partial Public Class plantillas
     End Property
     Private _Observaciones As String
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_plantillas_idGrupo", "enumeraciones")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_plantillas_idGrupo", "enumeraciones")>
     Public Property enumeraciones As enumeraciones
         Get
             Return Relaciones(Me).GetRelatedReference(Of enumeraciones)("gestioncacoaModel.FK_plantillas_idGrupo", "enumeraciones").Value
@@ -3053,17 +2739,7 @@ Partial Public Class plantillas
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property enumeracionesReference As EntityReference(Of enumeraciones)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of enumeraciones)("gestioncacoaModel.FK_plantillas_idGrupo", "enumeraciones")
-        End Get
-        Set(value As EntityReference(Of enumeraciones))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of enumeraciones)("gestioncacoaModel.FK_plantillas_idGrupo", "enumeraciones", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_plantillas_idPermiso", "permisos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_plantillas_idPermiso", "permisos")>
     Public Property permisos As permisos
         Get
             Return Relaciones(Me).GetRelatedReference(Of permisos)("gestioncacoaModel.FK_plantillas_idPermiso", "permisos").Value
@@ -3073,17 +2749,7 @@ Partial Public Class plantillas
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property permisosReference As EntityReference(Of permisos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of permisos)("gestioncacoaModel.FK_plantillas_idPermiso", "permisos")
-        End Get
-        Set(value As EntityReference(Of permisos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of permisos)("gestioncacoaModel.FK_plantillas_idPermiso", "permisos", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_plantillas_idFichero", "ficheros")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_plantillas_idFichero", "ficheros")>
     Public Property ficheros As ficheros
         Get
             Return Relaciones(Me).GetRelatedReference(Of ficheros)("gestioncacoaModel.FK_plantillas_idFichero", "ficheros").Value
@@ -3093,23 +2759,13 @@ Partial Public Class plantillas
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property ficherosReference As EntityReference(Of ficheros)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of ficheros)("gestioncacoaModel.FK_plantillas_idFichero", "ficheros")
-        End Get
-        Set(value As EntityReference(Of ficheros))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of ficheros)("gestioncacoaModel.FK_plantillas_idFichero", "ficheros", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="provincias"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="provincias")>
 Partial Public Class provincias
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idProvincia As Integer
         Get
             Return _idProvincia
@@ -3120,7 +2776,7 @@ Partial Public Class provincias
     End Property
     Private _idProvincia As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Nombre As String
         Get
             Return _Nombre
@@ -3133,11 +2789,11 @@ Partial Public Class provincias
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="registroentrada"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="registroentrada")>
 Partial Public Class registroentrada
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idRegistroEntrada As Integer
         Get
             Return _idRegistroEntrada
@@ -3148,7 +2804,7 @@ Partial Public Class registroentrada
     End Property
     Private _idRegistroEntrada As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idOrgano As Integer
         Get
             Return _idOrgano
@@ -3159,7 +2815,7 @@ Partial Public Class registroentrada
     End Property
     Private _idOrgano As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idTipoRegistroEntrada As Integer?
         Get
             Return _idTipoRegistroEntrada
@@ -3170,7 +2826,7 @@ Partial Public Class registroentrada
     End Property
     Private _idTipoRegistroEntrada As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NumeroRegistro As String
         Get
             Return _NumeroRegistro
@@ -3181,7 +2837,7 @@ Partial Public Class registroentrada
     End Property
     Private _NumeroRegistro As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaEntrada As Date
         Get
             Return _FechaEntrada
@@ -3192,7 +2848,7 @@ Partial Public Class registroentrada
     End Property
     Private _FechaEntrada As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaDocumento As Date
         Get
             Return _FechaDocumento
@@ -3203,7 +2859,7 @@ Partial Public Class registroentrada
     End Property
     Private _FechaDocumento As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PosicionSello As Integer
         Get
             Return _PosicionSello
@@ -3214,7 +2870,7 @@ Partial Public Class registroentrada
     End Property
     Private _PosicionSello As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Contenido As String
         Get
             Return _Contenido
@@ -3225,7 +2881,7 @@ Partial Public Class registroentrada
     End Property
     Private _Contenido As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Ubicacion As String
         Get
             Return _Ubicacion
@@ -3236,7 +2892,7 @@ Partial Public Class registroentrada
     End Property
     Private _Ubicacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NombreFichero As String
         Get
             Return _NombreFichero
@@ -3247,7 +2903,7 @@ Partial Public Class registroentrada
     End Property
     Private _NombreFichero As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property RecibidoPorSedeDigital As Boolean
         Get
             Return _RecibidoPorSedeDigital
@@ -3258,7 +2914,7 @@ Partial Public Class registroentrada
     End Property
     Private _RecibidoPorSedeDigital As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaPreparacion As Date?
         Get
             Return _FechaPreparacion
@@ -3269,7 +2925,7 @@ Partial Public Class registroentrada
     End Property
     Private _FechaPreparacion As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property SHA256FicheroPendienteFirma As String
         Get
             Return _SHA256FicheroPendienteFirma
@@ -3280,7 +2936,7 @@ Partial Public Class registroentrada
     End Property
     Private _SHA256FicheroPendienteFirma As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property SHA256RegistroAnterior As String
         Get
             Return _SHA256RegistroAnterior
@@ -3291,7 +2947,7 @@ Partial Public Class registroentrada
     End Property
     Private _SHA256RegistroAnterior As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaRegistro As Date?
         Get
             Return _FechaRegistro
@@ -3302,7 +2958,7 @@ Partial Public Class registroentrada
     End Property
     Private _FechaRegistro As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaError As Date?
         Get
             Return _FechaError
@@ -3313,7 +2969,7 @@ Partial Public Class registroentrada
     End Property
     Private _FechaError As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ErrorEnRegistro As String
         Get
             Return _ErrorEnRegistro
@@ -3324,7 +2980,7 @@ Partial Public Class registroentrada
     End Property
     Private _ErrorEnRegistro As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaAnulacion As Date?
         Get
             Return _FechaAnulacion
@@ -3335,7 +2991,7 @@ Partial Public Class registroentrada
     End Property
     Private _FechaAnulacion As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idRegistroAlQueAnula As Integer?
         Get
             Return _idRegistroAlQueAnula
@@ -3346,7 +3002,7 @@ Partial Public Class registroentrada
     End Property
     Private _idRegistroAlQueAnula As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idRegistroCorregido As Integer?
         Get
             Return _idRegistroCorregido
@@ -3357,7 +3013,7 @@ Partial Public Class registroentrada
     End Property
     Private _idRegistroCorregido As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idUsuarioRegistro As Integer?
         Get
             Return _idUsuarioRegistro
@@ -3368,7 +3024,7 @@ Partial Public Class registroentrada
     End Property
     Private _idUsuarioRegistro As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idUsuarioModificador As Integer?
         Get
             Return _idUsuarioModificador
@@ -3379,7 +3035,7 @@ Partial Public Class registroentrada
     End Property
     Private _idUsuarioModificador As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ipUsuarioModificador As String
         Get
             Return _ipUsuarioModificador
@@ -3390,7 +3046,7 @@ Partial Public Class registroentrada
     End Property
     Private _ipUsuarioModificador As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaUltimaModificacion As Date?
         Get
             Return _FechaUltimaModificacion
@@ -3401,7 +3057,7 @@ Partial Public Class registroentrada
     End Property
     Private _FechaUltimaModificacion As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registroentrada_idOrgano", "organos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registroentrada_idOrgano", "organos")>
     Public Property organos As organos
         Get
             Return Relaciones(Me).GetRelatedReference(Of organos)("gestioncacoaModel.FK_registroentrada_idOrgano", "organos").Value
@@ -3411,17 +3067,7 @@ Partial Public Class registroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property organosReference As EntityReference(Of organos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of organos)("gestioncacoaModel.FK_registroentrada_idOrgano", "organos")
-        End Get
-        Set(value As EntityReference(Of organos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of organos)("gestioncacoaModel.FK_registroentrada_idOrgano", "organos", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registroentrada_idUsuarioModificador", "usuarios")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registroentrada_idUsuarioModificador", "usuarios")>
     Public Property usuarios As usuarios
         Get
             Return Relaciones(Me).GetRelatedReference(Of usuarios)("gestioncacoaModel.FK_registroentrada_idUsuarioModificador", "usuarios").Value
@@ -3431,17 +3077,7 @@ Partial Public Class registroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property usuariosReference As EntityReference(Of usuarios)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of usuarios)("gestioncacoaModel.FK_registroentrada_idUsuarioModificador", "usuarios")
-        End Get
-        Set(value As EntityReference(Of usuarios))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of usuarios)("gestioncacoaModel.FK_registroentrada_idUsuarioModificador", "usuarios", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registroentrada_idRegistroAlQueAnula", "RegistroAlQueAnula")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registroentrada_idRegistroAlQueAnula", "RegistroAlQueAnula")>
     Public Property RegistroAlQueAnula As registroentrada
         Get
             Return Relaciones(Me).GetRelatedReference(Of registroentrada)("gestioncacoaModel.FK_registroentrada_idRegistroAlQueAnula", "RegistroAlQueAnula").Value
@@ -3451,17 +3087,7 @@ Partial Public Class registroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property RegistroAlQueAnulaReference As EntityReference(Of registroentrada)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of registroentrada)("gestioncacoaModel.FK_registroentrada_idRegistroAlQueAnula", "RegistroAlQueAnula")
-        End Get
-        Set(value As EntityReference(Of registroentrada))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of registroentrada)("gestioncacoaModel.FK_registroentrada_idRegistroAlQueAnula", "RegistroAlQueAnula", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idRegistroEntrada", "remitentesregistroentrada")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idRegistroEntrada", "remitentesregistroentrada")>
     Public Property remitentesregistroentrada As EntityCollection(Of remitentesregistroentrada)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of remitentesregistroentrada)("gestioncacoaModel.FK_remitentesregistroentrada_idRegistroEntrada", "remitentesregistroentrada")
@@ -3471,7 +3097,7 @@ Partial Public Class registroentrada
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idRegistroEntrada", "destinatariosregent")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregent_idRegistroEntrada", "destinatariosregent")>
     Public Property destinatariosregent As EntityCollection(Of destinatariosregent)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of destinatariosregent)("gestioncacoaModel.FK_destinatariosregent_idRegistroEntrada", "destinatariosregent")
@@ -3483,11 +3109,11 @@ Partial Public Class registroentrada
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="registrosalida"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="registrosalida")>
 Partial Public Class registrosalida
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idRegistroSalida As Integer
         Get
             Return _idRegistroSalida
@@ -3498,7 +3124,7 @@ Partial Public Class registrosalida
     End Property
     Private _idRegistroSalida As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idOrgano As Integer
         Get
             Return _idOrgano
@@ -3509,7 +3135,7 @@ Partial Public Class registrosalida
     End Property
     Private _idOrgano As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idTipoRegistroSalida As Integer?
         Get
             Return _idTipoRegistroSalida
@@ -3520,7 +3146,7 @@ Partial Public Class registrosalida
     End Property
     Private _idTipoRegistroSalida As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NumeroRegistro As String
         Get
             Return _NumeroRegistro
@@ -3531,7 +3157,7 @@ Partial Public Class registrosalida
     End Property
     Private _NumeroRegistro As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaCreacion As Date
         Get
             Return _FechaCreacion
@@ -3542,7 +3168,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaCreacion As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaDocumento As Date
         Get
             Return _FechaDocumento
@@ -3553,7 +3179,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaDocumento As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property PosicionSello As Integer
         Get
             Return _PosicionSello
@@ -3564,7 +3190,7 @@ Partial Public Class registrosalida
     End Property
     Private _PosicionSello As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property IncluirCodigoVerificacion As Boolean
         Get
             Return _IncluirCodigoVerificacion
@@ -3575,7 +3201,7 @@ Partial Public Class registrosalida
     End Property
     Private _IncluirCodigoVerificacion As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Contenido As String
         Get
             Return _Contenido
@@ -3586,7 +3212,7 @@ Partial Public Class registrosalida
     End Property
     Private _Contenido As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Ubicacion As String
         Get
             Return _Ubicacion
@@ -3597,7 +3223,7 @@ Partial Public Class registrosalida
     End Property
     Private _Ubicacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NombreFichero As String
         Get
             Return _NombreFichero
@@ -3608,7 +3234,7 @@ Partial Public Class registrosalida
     End Property
     Private _NombreFichero As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property DepartamentoOPersona As String
         Get
             Return _DepartamentoOPersona
@@ -3619,7 +3245,7 @@ Partial Public Class registrosalida
     End Property
     Private _DepartamentoOPersona As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property ReceptorRegistro As Boolean
         Get
             Return _ReceptorRegistro
@@ -3630,7 +3256,7 @@ Partial Public Class registrosalida
     End Property
     Private _ReceptorRegistro As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property RequiereAcuseReciboConCert As Boolean
         Get
             Return _RequiereAcuseReciboConCert
@@ -3641,7 +3267,7 @@ Partial Public Class registrosalida
     End Property
     Private _RequiereAcuseReciboConCert As Boolean
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaPreparacion As Date?
         Get
             Return _FechaPreparacion
@@ -3652,7 +3278,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaPreparacion As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property SHA256FicheroPendienteFirma As String
         Get
             Return _SHA256FicheroPendienteFirma
@@ -3663,7 +3289,7 @@ Partial Public Class registrosalida
     End Property
     Private _SHA256FicheroPendienteFirma As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property SHA256RegistroAnterior As String
         Get
             Return _SHA256RegistroAnterior
@@ -3674,7 +3300,7 @@ Partial Public Class registrosalida
     End Property
     Private _SHA256RegistroAnterior As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaValidacion As Date?
         Get
             Return _FechaValidacion
@@ -3685,7 +3311,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaValidacion As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaRegistro As Date?
         Get
             Return _FechaRegistro
@@ -3696,7 +3322,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaRegistro As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaError As Date?
         Get
             Return _FechaError
@@ -3707,7 +3333,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaError As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ErrorEnRegistro As String
         Get
             Return _ErrorEnRegistro
@@ -3718,7 +3344,7 @@ Partial Public Class registrosalida
     End Property
     Private _ErrorEnRegistro As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaAnulacion As Date?
         Get
             Return _FechaAnulacion
@@ -3729,7 +3355,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaAnulacion As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idRegistroAlQueAnula As Integer?
         Get
             Return _idRegistroAlQueAnula
@@ -3740,7 +3366,7 @@ Partial Public Class registrosalida
     End Property
     Private _idRegistroAlQueAnula As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idRegistroCorregido As Integer?
         Get
             Return _idRegistroCorregido
@@ -3751,7 +3377,7 @@ Partial Public Class registrosalida
     End Property
     Private _idRegistroCorregido As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCorreo As Integer?
         Get
             Return _idCorreo
@@ -3762,7 +3388,7 @@ Partial Public Class registrosalida
     End Property
     Private _idCorreo As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property DestinatarioCorreoTmp As String
         Get
             Return _DestinatarioCorreoTmp
@@ -3773,7 +3399,7 @@ Partial Public Class registrosalida
     End Property
     Private _DestinatarioCorreoTmp As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CopiaOcultaTmp As String
         Get
             Return _CopiaOcultaTmp
@@ -3784,7 +3410,7 @@ Partial Public Class registrosalida
     End Property
     Private _CopiaOcultaTmp As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property AsuntoCorreoTmp As String
         Get
             Return _AsuntoCorreoTmp
@@ -3795,7 +3421,7 @@ Partial Public Class registrosalida
     End Property
     Private _AsuntoCorreoTmp As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property CuerpoCorreoTmp As String
         Get
             Return _CuerpoCorreoTmp
@@ -3806,7 +3432,7 @@ Partial Public Class registrosalida
     End Property
     Private _CuerpoCorreoTmp As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idAccesoWeb As Integer?
         Get
             Return _idAccesoWeb
@@ -3817,7 +3443,7 @@ Partial Public Class registrosalida
     End Property
     Private _idAccesoWeb As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaDescarga As Date?
         Get
             Return _FechaDescarga
@@ -3828,7 +3454,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaDescarga As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idFicheroAcuseRecibo As Integer?
         Get
             Return _idFicheroAcuseRecibo
@@ -3839,7 +3465,7 @@ Partial Public Class registrosalida
     End Property
     Private _idFicheroAcuseRecibo As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idJustificanteNoDescarga As Integer?
         Get
             Return _idJustificanteNoDescarga
@@ -3850,7 +3476,7 @@ Partial Public Class registrosalida
     End Property
     Private _idJustificanteNoDescarga As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCorreoAvisoNoDescarga As Integer?
         Get
             Return _idCorreoAvisoNoDescarga
@@ -3861,7 +3487,7 @@ Partial Public Class registrosalida
     End Property
     Private _idCorreoAvisoNoDescarga As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idUsuarioModificador As Integer?
         Get
             Return _idUsuarioModificador
@@ -3872,7 +3498,7 @@ Partial Public Class registrosalida
     End Property
     Private _idUsuarioModificador As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ipUsuarioModificador As String
         Get
             Return _ipUsuarioModificador
@@ -3883,7 +3509,7 @@ Partial Public Class registrosalida
     End Property
     Private _ipUsuarioModificador As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaUltimaModificacion As Date?
         Get
             Return _FechaUltimaModificacion
@@ -3894,7 +3520,7 @@ Partial Public Class registrosalida
     End Property
     Private _FechaUltimaModificacion As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idOrgano", "organos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idOrgano", "organos")>
     Public Property organos As organos
         Get
             Return Relaciones(Me).GetRelatedReference(Of organos)("gestioncacoaModel.FK_registrosalida_idOrgano", "organos").Value
@@ -3904,17 +3530,7 @@ Partial Public Class registrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property organosReference As EntityReference(Of organos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of organos)("gestioncacoaModel.FK_registrosalida_idOrgano", "organos")
-        End Get
-        Set(value As EntityReference(Of organos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of organos)("gestioncacoaModel.FK_registrosalida_idOrgano", "organos", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idCorreo", "correos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idCorreo", "correos")>
     Public Property correos As correos
         Get
             Return Relaciones(Me).GetRelatedReference(Of correos)("gestioncacoaModel.FK_registrosalida_idCorreo", "correos").Value
@@ -3924,17 +3540,7 @@ Partial Public Class registrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property correosReference As EntityReference(Of correos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of correos)("gestioncacoaModel.FK_registrosalida_idCorreo", "correos")
-        End Get
-        Set(value As EntityReference(Of correos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of correos)("gestioncacoaModel.FK_registrosalida_idCorreo", "correos", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idUsuarioModificador", "usuarios")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idUsuarioModificador", "usuarios")>
     Public Property usuarios As usuarios
         Get
             Return Relaciones(Me).GetRelatedReference(Of usuarios)("gestioncacoaModel.FK_registrosalida_idUsuarioModificador", "usuarios").Value
@@ -3944,17 +3550,7 @@ Partial Public Class registrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property usuariosReference As EntityReference(Of usuarios)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of usuarios)("gestioncacoaModel.FK_registrosalida_idUsuarioModificador", "usuarios")
-        End Get
-        Set(value As EntityReference(Of usuarios))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of usuarios)("gestioncacoaModel.FK_registrosalida_idUsuarioModificador", "usuarios", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idRegistroAlQueAnula", "RegistroAlQueAnula")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_registrosalida_idRegistroAlQueAnula", "RegistroAlQueAnula")>
     Public Property RegistroAlQueAnula As registrosalida
         Get
             Return Relaciones(Me).GetRelatedReference(Of registrosalida)("gestioncacoaModel.FK_registrosalida_idRegistroAlQueAnula", "RegistroAlQueAnula").Value
@@ -3964,17 +3560,7 @@ Partial Public Class registrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property RegistroAlQueAnulaReference As EntityReference(Of registrosalida)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of registrosalida)("gestioncacoaModel.FK_registrosalida_idRegistroAlQueAnula", "RegistroAlQueAnula")
-        End Get
-        Set(value As EntityReference(Of registrosalida))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of registrosalida)("gestioncacoaModel.FK_registrosalida_idRegistroAlQueAnula", "RegistroAlQueAnula", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idRegistroSalida", "validadoresregistrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idRegistroSalida", "validadoresregistrosalida")>
     Public Property validadoresregistrosalida As EntityCollection(Of validadoresregistrosalida)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of validadoresregistrosalida)("gestioncacoaModel.FK_validadoresregistrosalida_idRegistroSalida", "validadoresregistrosalida")
@@ -3984,7 +3570,7 @@ Partial Public Class registrosalida
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idRegistroSalida", "destinatariosregistrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariosregistrosalida_idRegistroSalida", "destinatariosregistrosalida")>
     Public Property destinatariosregistrosalida As EntityCollection(Of destinatariosregistrosalida)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of destinatariosregistrosalida)("gestioncacoaModel.FK_destinatariosregistrosalida_idRegistroSalida", "destinatariosregistrosalida")
@@ -3996,11 +3582,11 @@ Partial Public Class registrosalida
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="remitentesregistroentrada"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="remitentesregistroentrada")>
 Partial Public Class remitentesregistroentrada
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idRemitente As Integer
         Get
             Return _idRemitente
@@ -4011,7 +3597,7 @@ Partial Public Class remitentesregistroentrada
     End Property
     Private _idRemitente As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idRegistroEntrada As Integer
         Get
             Return _idRegistroEntrada
@@ -4022,7 +3608,7 @@ Partial Public Class remitentesregistroentrada
     End Property
     Private _idRegistroEntrada As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idComunicante As Integer
         Get
             Return _idComunicante
@@ -4033,7 +3619,7 @@ Partial Public Class remitentesregistroentrada
     End Property
     Private _idComunicante As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idDepartamentoOPersona As Integer?
         Get
             Return _idDepartamentoOPersona
@@ -4044,7 +3630,7 @@ Partial Public Class remitentesregistroentrada
     End Property
     Private _idDepartamentoOPersona As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Telefono As String
         Get
             Return _Telefono
@@ -4055,7 +3641,7 @@ Partial Public Class remitentesregistroentrada
     End Property
     Private _Telefono As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Email As String
         Get
             Return _Email
@@ -4066,7 +3652,7 @@ Partial Public Class remitentesregistroentrada
     End Property
     Private _Email As String
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idRegistroEntrada", "registroentrada")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idRegistroEntrada", "registroentrada")>
     Public Property registroentrada As registroentrada
         Get
             Return Relaciones(Me).GetRelatedReference(Of registroentrada)("gestioncacoaModel.FK_remitentesregistroentrada_idRegistroEntrada", "registroentrada").Value
@@ -4076,17 +3662,7 @@ Partial Public Class remitentesregistroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property registroentradaReference As EntityReference(Of registroentrada)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of registroentrada)("gestioncacoaModel.FK_remitentesregistroentrada_idRegistroEntrada", "registroentrada")
-        End Get
-        Set(value As EntityReference(Of registroentrada))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of registroentrada)("gestioncacoaModel.FK_remitentesregistroentrada_idRegistroEntrada", "registroentrada", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idComunicante", "entidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idComunicante", "entidades")>
     Public Property entidades As entidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_remitentesregistroentrada_idComunicante", "entidades").Value
@@ -4096,17 +3672,7 @@ Partial Public Class remitentesregistroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property entidadesReference As EntityReference(Of entidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_remitentesregistroentrada_idComunicante", "entidades")
-        End Get
-        Set(value As EntityReference(Of entidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of entidades)("gestioncacoaModel.FK_remitentesregistroentrada_idComunicante", "entidades", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idDepartamentoOPersona", "componentesentidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentesregistroentrada_idDepartamentoOPersona", "componentesentidades")>
     Public Property componentesentidades As componentesentidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_remitentesregistroentrada_idDepartamentoOPersona", "componentesentidades").Value
@@ -4116,23 +3682,13 @@ Partial Public Class remitentesregistroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property componentesentidadesReference As EntityReference(Of componentesentidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_remitentesregistroentrada_idDepartamentoOPersona", "componentesentidades")
-        End Get
-        Set(value As EntityReference(Of componentesentidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_remitentesregistroentrada_idDepartamentoOPersona", "componentesentidades", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="remitentestiposregistroentrada"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="remitentestiposregistroentrada")>
 Partial Public Class remitentestiposregistroentrada
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idRemitente As Integer
         Get
             Return _idRemitente
@@ -4143,7 +3699,7 @@ Partial Public Class remitentestiposregistroentrada
     End Property
     Private _idRemitente As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idTipoRegistroEntrada As Integer
         Get
             Return _idTipoRegistroEntrada
@@ -4154,7 +3710,7 @@ Partial Public Class remitentestiposregistroentrada
     End Property
     Private _idTipoRegistroEntrada As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idComunicante As Integer
         Get
             Return _idComunicante
@@ -4165,7 +3721,7 @@ Partial Public Class remitentestiposregistroentrada
     End Property
     Private _idComunicante As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idDepartamentoOPersona As Integer?
         Get
             Return _idDepartamentoOPersona
@@ -4176,7 +3732,7 @@ Partial Public Class remitentestiposregistroentrada
     End Property
     Private _idDepartamentoOPersona As Integer?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentestiposregistroentrada_idComunicante", "entidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentestiposregistroentrada_idComunicante", "entidades")>
     Public Property entidades As entidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_remitentestiposregistroentrada_idComunicante", "entidades").Value
@@ -4186,17 +3742,7 @@ Partial Public Class remitentestiposregistroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property entidadesReference As EntityReference(Of entidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of entidades)("gestioncacoaModel.FK_remitentestiposregistroentrada_idComunicante", "entidades")
-        End Get
-        Set(value As EntityReference(Of entidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of entidades)("gestioncacoaModel.FK_remitentestiposregistroentrada_idComunicante", "entidades", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentestiposregistroentrada_idDepartamentoOPersona", "componentesentidades")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentestiposregistroentrada_idDepartamentoOPersona", "componentesentidades")>
     Public Property componentesentidades As componentesentidades
         Get
             Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_remitentestiposregistroentrada_idDepartamentoOPersona", "componentesentidades").Value
@@ -4206,23 +3752,13 @@ Partial Public Class remitentestiposregistroentrada
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property componentesentidadesReference As EntityReference(Of componentesentidades)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_remitentestiposregistroentrada_idDepartamentoOPersona", "componentesentidades")
-        End Get
-        Set(value As EntityReference(Of componentesentidades))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of componentesentidades)("gestioncacoaModel.FK_remitentestiposregistroentrada_idDepartamentoOPersona", "componentesentidades", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="tiposregistroentrada"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="tiposregistroentrada")>
 Partial Public Class tiposregistroentrada
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idTipoRegistroEntrada As Integer
         Get
             Return _idTipoRegistroEntrada
@@ -4233,7 +3769,7 @@ Partial Public Class tiposregistroentrada
     End Property
     Private _idTipoRegistroEntrada As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -4244,7 +3780,7 @@ Partial Public Class tiposregistroentrada
     End Property
     Private _Descripcion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idOrgano As Integer?
         Get
             Return _idOrgano
@@ -4255,7 +3791,7 @@ Partial Public Class tiposregistroentrada
     End Property
     Private _idOrgano As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Ubicacion As String
         Get
             Return _Ubicacion
@@ -4266,7 +3802,7 @@ Partial Public Class tiposregistroentrada
     End Property
     Private _Ubicacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Contenido As String
         Get
             Return _Contenido
@@ -4277,7 +3813,7 @@ Partial Public Class tiposregistroentrada
     End Property
     Private _Contenido As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaAlta As Date
         Get
             Return _FechaAlta
@@ -4288,7 +3824,7 @@ Partial Public Class tiposregistroentrada
     End Property
     Private _FechaAlta As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaBaja As Date?
         Get
             Return _FechaBaja
@@ -4299,7 +3835,7 @@ Partial Public Class tiposregistroentrada
     End Property
     Private _FechaBaja As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentestiposregistroentrada_idTipoRegistroEntrada", "remitentestiposregistroentrada")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_remitentestiposregistroentrada_idTipoRegistroEntrada", "remitentestiposregistroentrada")>
     Public Property remitentestiposregistroentrada As EntityCollection(Of remitentestiposregistroentrada)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of remitentestiposregistroentrada)("gestioncacoaModel.FK_remitentestiposregistroentrada_idTipoRegistroEntrada", "remitentestiposregistroentrada")
@@ -4309,7 +3845,7 @@ Partial Public Class tiposregistroentrada
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiporegent_idTipoRegistroEntrada", "destinatariostiporegent")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiporegent_idTipoRegistroEntrada", "destinatariostiporegent")>
     Public Property destinatariostiporegent As EntityCollection(Of destinatariostiporegent)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of destinatariostiporegent)("gestioncacoaModel.FK_destinatariostiporegent_idTipoRegistroEntrada", "destinatariostiporegent")
@@ -4321,11 +3857,11 @@ Partial Public Class tiposregistroentrada
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="tiposregistrosalida"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="tiposregistrosalida")>
 Partial Public Class tiposregistrosalida
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idTipoRegistroSalida As Integer
         Get
             Return _idTipoRegistroSalida
@@ -4336,7 +3872,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _idTipoRegistroSalida As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Descripcion As String
         Get
             Return _Descripcion
@@ -4347,7 +3883,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _Descripcion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idOrgano As Integer?
         Get
             Return _idOrgano
@@ -4358,7 +3894,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _idOrgano As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Ubicacion As String
         Get
             Return _Ubicacion
@@ -4369,7 +3905,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _Ubicacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Contenido As String
         Get
             Return _Contenido
@@ -4380,7 +3916,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _Contenido As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Asunto As String
         Get
             Return _Asunto
@@ -4391,7 +3927,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _Asunto As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Cuerpo As String
         Get
             Return _Cuerpo
@@ -4402,7 +3938,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _Cuerpo As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaAlta As Date
         Get
             Return _FechaAlta
@@ -4413,7 +3949,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _FechaAlta As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaBaja As Date?
         Get
             Return _FechaBaja
@@ -4424,7 +3960,7 @@ Partial Public Class tiposregistrosalida
     End Property
     Private _FechaBaja As Date?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiposregistrosalida_idTipoRegistroSalida", "destinatariostiposregistrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_destinatariostiposregistrosalida_idTipoRegistroSalida", "destinatariostiposregistrosalida")>
     Public Property destinatariostiposregistrosalida As EntityCollection(Of destinatariostiposregistrosalida)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of destinatariostiposregistrosalida)("gestioncacoaModel.FK_destinatariostiposregistrosalida_idTipoRegistroSalida", "destinatariostiposregistrosalida")
@@ -4434,7 +3970,7 @@ Partial Public Class tiposregistrosalida
         End Set
     End Property
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadorestiposregistrosalida_idTipoRegistroSalida", "validadorestiposregistrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadorestiposregistrosalida_idTipoRegistroSalida", "validadorestiposregistrosalida")>
     Public Property validadorestiposregistrosalida As EntityCollection(Of validadorestiposregistrosalida)
         Get
             Return Relaciones(Me).GetRelatedCollection(Of validadorestiposregistrosalida)("gestioncacoaModel.FK_validadorestiposregistrosalida_idTipoRegistroSalida", "validadorestiposregistrosalida")
@@ -4446,11 +3982,11 @@ Partial Public Class tiposregistrosalida
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="usuarios"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="usuarios")>
 Partial Public Class usuarios
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idUsuario As Integer
         Get
             Return _idUsuario
@@ -4461,7 +3997,7 @@ Partial Public Class usuarios
     End Property
     Private _idUsuario As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Usuario As String
         Get
             Return _Usuario
@@ -4472,7 +4008,7 @@ Partial Public Class usuarios
     End Property
     Private _Usuario As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Nombre As String
         Get
             Return _Nombre
@@ -4483,7 +4019,7 @@ Partial Public Class usuarios
     End Property
     Private _Nombre As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property SHA1Passwd As String
         Get
             Return _SHA1Passwd
@@ -4494,7 +4030,7 @@ Partial Public Class usuarios
     End Property
     Private _SHA1Passwd As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idGrupo As Integer?
         Get
             Return _idGrupo
@@ -4505,7 +4041,7 @@ Partial Public Class usuarios
     End Property
     Private _idGrupo As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idTema As Integer?
         Get
             Return _idTema
@@ -4516,7 +4052,7 @@ Partial Public Class usuarios
     End Property
     Private _idTema As Integer?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_usuarios_idGrupo", "gruposusuarios")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_usuarios_idGrupo", "gruposusuarios")>
     Public Property gruposusuarios As gruposusuarios
         Get
             Return Relaciones(Me).GetRelatedReference(Of gruposusuarios)("gestioncacoaModel.FK_usuarios_idGrupo", "gruposusuarios").Value
@@ -4526,17 +4062,7 @@ Partial Public Class usuarios
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property gruposusuariosReference As EntityReference(Of gruposusuarios)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of gruposusuarios)("gestioncacoaModel.FK_usuarios_idGrupo", "gruposusuarios")
-        End Get
-        Set(value As EntityReference(Of gruposusuarios))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of gruposusuarios)("gestioncacoaModel.FK_usuarios_idGrupo", "gruposusuarios", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_usuarios_idTema", "enumeraciones")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_usuarios_idTema", "enumeraciones")>
     Public Property enumeraciones As enumeraciones
         Get
             Return Relaciones(Me).GetRelatedReference(Of enumeraciones)("gestioncacoaModel.FK_usuarios_idTema", "enumeraciones").Value
@@ -4546,23 +4072,13 @@ Partial Public Class usuarios
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property enumeracionesReference As EntityReference(Of enumeraciones)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of enumeraciones)("gestioncacoaModel.FK_usuarios_idTema", "enumeraciones")
-        End Get
-        Set(value As EntityReference(Of enumeraciones))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of enumeraciones)("gestioncacoaModel.FK_usuarios_idTema", "enumeraciones", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="v_registroentradaextendido"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="v_registroentradaextendido")>
 Partial Public Class v_registroentradaextendido
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idRegistroEntrada As Integer
         Get
             Return _idRegistroEntrada
@@ -4573,7 +4089,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _idRegistroEntrada As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idOrgano As Integer
         Get
             Return _idOrgano
@@ -4584,7 +4100,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _idOrgano As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NumeroRegistro As String
         Get
             Return _NumeroRegistro
@@ -4595,7 +4111,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _NumeroRegistro As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaEntrada As Date
         Get
             Return _FechaEntrada
@@ -4606,7 +4122,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _FechaEntrada As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaDocumento As Date
         Get
             Return _FechaDocumento
@@ -4617,7 +4133,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _FechaDocumento As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaRegistro As Date?
         Get
             Return _FechaRegistro
@@ -4628,7 +4144,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _FechaRegistro As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Contenido As String
         Get
             Return _Contenido
@@ -4639,7 +4155,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _Contenido As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Ubicacion As String
         Get
             Return _Ubicacion
@@ -4650,7 +4166,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _Ubicacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NombreFichero As String
         Get
             Return _NombreFichero
@@ -4661,7 +4177,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _NombreFichero As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Remitentes As String
         Get
             Return _Remitentes
@@ -4672,7 +4188,7 @@ Partial Public Class v_registroentradaextendido
     End Property
     Private _Remitentes As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Destinatarios As String
         Get
             Return _Destinatarios
@@ -4685,11 +4201,11 @@ Partial Public Class v_registroentradaextendido
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="v_registrosalidaextendido"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="v_registrosalidaextendido")>
 Partial Public Class v_registrosalidaextendido
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idRegistroSalida As Integer
         Get
             Return _idRegistroSalida
@@ -4700,7 +4216,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _idRegistroSalida As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idOrgano As Integer
         Get
             Return _idOrgano
@@ -4711,7 +4227,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _idOrgano As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NumeroRegistro As String
         Get
             Return _NumeroRegistro
@@ -4722,7 +4238,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _NumeroRegistro As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaCreacion As Date
         Get
             Return _FechaCreacion
@@ -4733,7 +4249,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _FechaCreacion As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property FechaDocumento As Date
         Get
             Return _FechaDocumento
@@ -4744,7 +4260,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _FechaDocumento As Date
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaRegistro As Date?
         Get
             Return _FechaRegistro
@@ -4755,7 +4271,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _FechaRegistro As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaValidacion As Date?
         Get
             Return _FechaValidacion
@@ -4766,7 +4282,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _FechaValidacion As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Contenido As String
         Get
             Return _Contenido
@@ -4777,7 +4293,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _Contenido As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Ubicacion As String
         Get
             Return _Ubicacion
@@ -4788,7 +4304,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _Ubicacion As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property NombreFichero As String
         Get
             Return _NombreFichero
@@ -4799,7 +4315,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _NombreFichero As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Remitentes As String
         Get
             Return _Remitentes
@@ -4810,7 +4326,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _Remitentes As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property Destinatarios As String
         Get
             Return _Destinatarios
@@ -4821,7 +4337,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _Destinatarios As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idFicheroAcuseRecibo As Integer?
         Get
             Return _idFicheroAcuseRecibo
@@ -4832,7 +4348,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _idFicheroAcuseRecibo As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idJustificanteNoDescarga As Integer?
         Get
             Return _idJustificanteNoDescarga
@@ -4843,7 +4359,7 @@ Partial Public Class v_registrosalidaextendido
     End Property
     Private _idJustificanteNoDescarga As Integer?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCorreoAvisoNoDescarga As Integer?
         Get
             Return _idCorreoAvisoNoDescarga
@@ -4856,11 +4372,11 @@ Partial Public Class v_registrosalidaextendido
 
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="validadoresregistrosalida"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="validadoresregistrosalida")>
 Partial Public Class validadoresregistrosalida
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idValidador As Integer
         Get
             Return _idValidador
@@ -4871,7 +4387,7 @@ Partial Public Class validadoresregistrosalida
     End Property
     Private _idValidador As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idRegistroSalida As Integer
         Get
             Return _idRegistroSalida
@@ -4882,7 +4398,7 @@ Partial Public Class validadoresregistrosalida
     End Property
     Private _idRegistroSalida As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idFirmante As Integer
         Get
             Return _idFirmante
@@ -4893,7 +4409,7 @@ Partial Public Class validadoresregistrosalida
     End Property
     Private _idFirmante As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property FechaValidacion As Date?
         Get
             Return _FechaValidacion
@@ -4904,7 +4420,7 @@ Partial Public Class validadoresregistrosalida
     End Property
     Private _FechaValidacion As Date?
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property ip As String
         Get
             Return _ip
@@ -4915,7 +4431,7 @@ Partial Public Class validadoresregistrosalida
     End Property
     Private _ip As String
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=True)>
     Public Property idCorreo As Integer?
         Get
             Return _idCorreo
@@ -4926,7 +4442,7 @@ Partial Public Class validadoresregistrosalida
     End Property
     Private _idCorreo As Integer?
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idRegistroSalida", "registrosalida")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idRegistroSalida", "registrosalida")>
     Public Property registrosalida As registrosalida
         Get
             Return Relaciones(Me).GetRelatedReference(Of registrosalida)("gestioncacoaModel.FK_validadoresregistrosalida_idRegistroSalida", "registrosalida").Value
@@ -4936,17 +4452,7 @@ Partial Public Class validadoresregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property registrosalidaReference As EntityReference(Of registrosalida)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of registrosalida)("gestioncacoaModel.FK_validadoresregistrosalida_idRegistroSalida", "registrosalida")
-        End Get
-        Set(value As EntityReference(Of registrosalida))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of registrosalida)("gestioncacoaModel.FK_validadoresregistrosalida_idRegistroSalida", "registrosalida", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idFirmante", "firmantesregistro")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idFirmante", "firmantesregistro")>
     Public Property firmantesregistro As firmantesregistro
         Get
             Return Relaciones(Me).GetRelatedReference(Of firmantesregistro)("gestioncacoaModel.FK_validadoresregistrosalida_idFirmante", "firmantesregistro").Value
@@ -4956,17 +4462,7 @@ Partial Public Class validadoresregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property firmantesregistroReference As EntityReference(Of firmantesregistro)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of firmantesregistro)("gestioncacoaModel.FK_validadoresregistrosalida_idFirmante", "firmantesregistro")
-        End Get
-        Set(value As EntityReference(Of firmantesregistro))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of firmantesregistro)("gestioncacoaModel.FK_validadoresregistrosalida_idFirmante", "firmantesregistro", value)
-        End Set
-    End Property
-
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idCorreo", "correos")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadoresregistrosalida_idCorreo", "correos")>
     Public Property correos As correos
         Get
             Return Relaciones(Me).GetRelatedReference(Of correos)("gestioncacoaModel.FK_validadoresregistrosalida_idCorreo", "correos").Value
@@ -4976,23 +4472,13 @@ Partial Public Class validadoresregistrosalida
         End Set
     End Property
 
-    <Browsable(False), DataMember>
-    Public Property correosReference As EntityReference(Of correos)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of correos)("gestioncacoaModel.FK_validadoresregistrosalida_idCorreo", "correos")
-        End Get
-        Set(value As EntityReference(Of correos))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of correos)("gestioncacoaModel.FK_validadoresregistrosalida_idCorreo", "correos", value)
-        End Set
-    End Property
-
 End Class
 
-<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="validadorestiposregistrosalida"), Serializable, DataContract(IsReference:=True)>
+<EdmEntityType(NamespaceName:="gestioncacoaModel", Name:="validadorestiposregistrosalida")>
 Partial Public Class validadorestiposregistrosalida
     Inherits EntityObject
 
-    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)>
     Public Property idValidador As Integer
         Get
             Return _idValidador
@@ -5003,7 +4489,7 @@ Partial Public Class validadorestiposregistrosalida
     End Property
     Private _idValidador As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idTipoRegistroSalida As Integer
         Get
             Return _idTipoRegistroSalida
@@ -5014,7 +4500,7 @@ Partial Public Class validadorestiposregistrosalida
     End Property
     Private _idTipoRegistroSalida As Integer
 
-    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False), DataMember>
+    <EdmScalarProperty(EntityKeyProperty:=False, IsNullable:=False)>
     Public Property idFirmante As Integer
         Get
             Return _idFirmante
@@ -5025,23 +4511,13 @@ Partial Public Class validadorestiposregistrosalida
     End Property
     Private _idFirmante As Integer
 
-    <XmlIgnore, SoapIgnore, DataMember, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadorestiposregistrosalida_idFirmante", "firmantesregistro")>
+    <XmlIgnore, EdmRelationshipNavigationProperty("gestioncacoaModel", "FK_validadorestiposregistrosalida_idFirmante", "firmantesregistro")>
     Public Property firmantesregistro As firmantesregistro
         Get
             Return Relaciones(Me).GetRelatedReference(Of firmantesregistro)("gestioncacoaModel.FK_validadorestiposregistrosalida_idFirmante", "firmantesregistro").Value
         End Get
         Set(value As firmantesregistro)
             Relaciones(Me).GetRelatedReference(Of firmantesregistro)("gestioncacoaModel.FK_validadorestiposregistrosalida_idFirmante", "firmantesregistro").Value = value
-        End Set
-    End Property
-
-    <Browsable(False), DataMember>
-    Public Property firmantesregistroReference As EntityReference(Of firmantesregistro)
-        Get
-            Return Relaciones(Me).GetRelatedReference(Of firmantesregistro)("gestioncacoaModel.FK_validadorestiposregistrosalida_idFirmante", "firmantesregistro")
-        End Get
-        Set(value As EntityReference(Of firmantesregistro))
-            If value IsNot Nothing Then Relaciones(Me).InitializeRelatedReference(Of firmantesregistro)("gestioncacoaModel.FK_validadorestiposregistrosalida_idFirmante", "firmantesregistro", value)
         End Set
     End Property
 
