@@ -24,15 +24,7 @@ Namespace PKICOAS
             Servidor_PKI
         End Enum
 
-        ''' <summary>What the last Conectar was given (the PKI server itself is not part of this build).</summary>
-        Public Shared Property Referencia As Byte()
-        Public Shared Property Localizacion As LocalizacionEnum
-        Public Shared Property Parametros As Object
-
         Public Shared Sub Conectar(Referencia As Byte(), Localizacion As LocalizacionEnum, Parametros As Object)
-            PKI_SOLDEREL.Referencia = Referencia
-            PKI_SOLDEREL.Localizacion = Localizacion
-            PKI_SOLDEREL.Parametros = Parametros
         End Sub
 
         ''' <summary>SHA-256 of the data, lower-case hex (same form as PKI_COAS.CalcularHashSHA256).</summary>
