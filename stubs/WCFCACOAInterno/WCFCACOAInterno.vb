@@ -9,9 +9,7 @@ Namespace WCFCACOAInterno
 
     ''' <summary>Identifies the caller to the service (Tipo: the kind of client, 1 for this program).</summary>
     Public Class Autenticador
-        Public ReadOnly Property Tipo As Integer
         Public Sub New(Tipo As Integer)
-            Me.Tipo = Tipo
         End Sub
     End Class
 
