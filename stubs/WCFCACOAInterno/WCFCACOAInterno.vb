@@ -7,7 +7,7 @@ Imports System.Security.Cryptography
 
 Namespace WCFCACOAInterno
 
-    ''' <summary>Identifies the caller to the service (Tipo: the kind of client, 1 for this program).</summary>
+    ''' <summary>Identifies the caller to the service (the constructor takes the kind of client, 1 for this program).</summary>
     Public Class Autenticador
         Public Sub New(Tipo As Integer)
         End Sub
