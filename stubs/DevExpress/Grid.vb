@@ -195,6 +195,7 @@ Namespace DevExpress.Xpf.Grid
         Private ReadOnly mapa As New Dictionary(Of DataGridColumn, GridColumn)
         Private _view As DataViewBase
         Private nuevoItem As Object
+        Private selector As DataGridColumn
         Private sincronizando As Boolean
 
         Public Shared ReadOnly ItemsSourceProperty As DependencyProperty = DependencyProperty.Register("ItemsSource", GetType(Object), GetType(GridControl),
@@ -454,7 +455,10 @@ Namespace DevExpress.Xpf.Grid
             For Each c In Columns.Where(Function(x) x.VisibleIndex >= 0).OrderBy(Function(x) x.VisibleIndex).ToList()
                 orden.Insert(Math.Min(c.VisibleIndex, orden.Count), c)
             Next
-            If Tabla IsNot Nothing AndAlso Tabla.ShowCheckBoxSelectorColumn AndAlso Rejilla.SelectionMode <> DataGridSelectionMode.Single Then Rejilla.Columns.Add(ColumnaSelector())
+            If Tabla IsNot Nothing AndAlso Tabla.ShowCheckBoxSelectorColumn AndAlso Rejilla.SelectionMode <> DataGridSelectionMode.Single Then
+                selector = ColumnaSelector()
+                Rejilla.Columns.Add(selector)
+            End If
             For Each c In orden
                 c.Owner = Me
                 If Not c.Visible Then Continue For
@@ -466,10 +470,12 @@ Namespace DevExpress.Xpf.Grid
         End Sub
 
         Private Shared Function ColumnaSelector() As DataGridColumn
+            ' The box only shows the row's selection: a click on the cell toggles it (Rejilla_PreviewMouseLeftButtonDown).
             Dim f As New FrameworkElementFactory(GetType(CheckBox))
             f.SetValue(FrameworkElement.HorizontalAlignmentProperty, HorizontalAlignment.Center)
-            f.SetBinding(ToggleButton.IsCheckedProperty, New Binding("IsSelected") With {.RelativeSource = New RelativeSource(RelativeSourceMode.FindAncestor, GetType(DataGridRow), 1), .Mode = BindingMode.TwoWay})
-            Return New DataGridTemplateColumn With {.CellTemplate = New DataTemplate With {.VisualTree = f}, .Width = New DataGridLength(28), .CanUserResize = False}
+            f.SetValue(UIElement.IsHitTestVisibleProperty, False)
+            f.SetBinding(ToggleButton.IsCheckedProperty, New Binding("IsSelected") With {.RelativeSource = New RelativeSource(RelativeSourceMode.FindAncestor, GetType(DataGridRow), 1), .Mode = BindingMode.OneWay})
+            Return New DataGridTemplateColumn With {.CellTemplate = New DataTemplate With {.VisualTree = f}, .Width = New DataGridLength(28), .CanUserResize = False, .IsReadOnly = True}
         End Function
 
         Protected Overrides Sub OnInitialized(e As EventArgs)
@@ -561,15 +567,26 @@ Namespace DevExpress.Xpf.Grid
         End Sub
 
         ' A click on a control inside a row (a cell button, a template button) makes that row current first.
+        ' A click in the selector column toggles that row alone: the cell's own handler then selects only its
+        ' row, so the toggled selection is put back once the grid has handled the click.
         Private Sub Rejilla_PreviewMouseLeftButtonDown(sender As Object, e As MouseButtonEventArgs)
-            Dim d = TryCast(e.OriginalSource, DependencyObject)
+            Dim d = TryCast(e.OriginalSource, DependencyObject), celda As DataGridCell = Nothing
             While d IsNot Nothing AndAlso Not TypeOf d Is DataGridRow
+                If TypeOf d Is DataGridCell Then celda = CType(d, DataGridCell)
                 d = If(TypeOf d Is Visual, VisualTreeHelper.GetParent(d), LogicalTreeHelper.GetParent(d))
             End While
             Dim fila = TryCast(d, DataGridRow)
-            If fila IsNot Nothing AndAlso fila.Item IsNot CollectionView.NewItemPlaceholder AndAlso Rejilla.CurrentItem IsNot fila.Item Then
-                Rejilla.CurrentItem = fila.Item
-            End If
+            If fila Is Nothing OrElse fila.Item Is CollectionView.NewItemPlaceholder Then Return
+            If Rejilla.CurrentItem IsNot fila.Item Then Rejilla.CurrentItem = fila.Item
+            If celda Is Nothing OrElse celda.Column IsNot selector Then Return
+            Dim elegidos = Rejilla.SelectedItems.Cast(Of Object)().ToList()
+            If Not elegidos.Remove(fila.Item) Then elegidos.Add(fila.Item)
+            Dispatcher.BeginInvoke(DispatcherPriority.Input, New Action(Sub()
+                                                                            Rejilla.UnselectAll()
+                                                                            For Each i In elegidos
+                                                                                Rejilla.SelectedItems.Add(i)
+                                                                            Next
+                                                                        End Sub))
         End Sub
 
         ' ---- editing ----
@@ -597,6 +614,18 @@ Namespace DevExpress.Xpf.Grid
         Friend Sub NotificarCambioCelda(item As Object, col As GridColumn)
             If item Is CollectionView.NewItemPlaceholder Then Return
             If Tabla IsNot Nothing Then Tabla.OnCellValueChanged(New CellValueChangedEventArgs(col, item, RowHandleDe(item), LeerValor(item, col.FieldName)))
+        End Sub
+
+        ''' <summary>A value picked in the new-item row: a row holding it is added through the collection view, then its cell change is reported.</summary>
+        Friend Sub NuevaFilaCon(col As GridColumn, valor As Object)
+            If Not Rejilla.CommitEdit(DataGridEditingUnit.Row, True) Then Return
+            Dim vista = CType(Rejilla.Items, IEditableCollectionView)
+            Dim item = vista.AddNew()
+            Rejilla_InitializingNewItem(Rejilla, New InitializingNewItemEventArgs(item))
+            EscribirValor(item, col.FieldName, valor)
+            vista.CommitNew()
+            nuevoItem = Nothing
+            NotificarCambioCelda(item, col)
         End Sub
 
         Private Sub Rejilla_RowEditEnding(sender As Object, e As DataGridRowEditEndingEventArgs)
@@ -773,7 +802,15 @@ Namespace DevExpress.Xpf.Grid
                 lista.SetBinding(ItemsControl.ItemsSourceProperty, New Binding("ItemsSource") With {.Source = cb})
                 lista.SetBinding(If(String.IsNullOrEmpty(cb.ValueMember), Selector.SelectedItemProperty, Selector.SelectedValueProperty), New Binding(col.FieldName) With {.Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
                 AddHandler lista.SelectionChanged, Sub()
-                                                       If (lista.IsDropDownOpen OrElse lista.IsKeyboardFocusWithin) AndAlso col.Owner IsNot Nothing Then col.Owner.NotificarCambioCelda(DataContext, col)
+                                                       If Not (lista.IsDropDownOpen OrElse lista.IsKeyboardFocusWithin) OrElse col.Owner Is Nothing Then Return
+                                                       If DataContext IsNot CollectionView.NewItemPlaceholder Then
+                                                           col.Owner.NotificarCambioCelda(DataContext, col)
+                                                       ElseIf lista.SelectedItem IsNot Nothing Then
+                                                           ' The new-item row holds no row to bind to: the pick becomes a new row.
+                                                           Dim valor = If(String.IsNullOrEmpty(cb.ValueMember), lista.SelectedItem, lista.SelectedValue)
+                                                           lista.SelectedItem = Nothing
+                                                           Dispatcher.BeginInvoke(DispatcherPriority.Background, New Action(Sub() col.Owner.NuevaFilaCon(col, valor)))
+                                                       End If
                                                    End Sub
                 Children.Add(lista)
             End If

@@ -80,10 +80,14 @@ Namespace tsWPF
             End Try
         End Sub
 
-        ''' <summary>Fills the list again (the screen sets its grid), keeping the current row by its key (ObtieneCampoIndice).</summary>
+        ''' <summary>
+        ''' Fills the list again from a fresh context (the screen sets its grid), so it shows what the database holds
+        ''' and its rows belong to the context that saves and deletes them; the current row is kept by its key (ObtieneCampoIndice).
+        ''' </summary>
         Private Sub Carga(BackGround As Boolean)
             Dim g = uc.ObtieneRejilla(), campo = uc.ObtieneCampoIndice()
             Dim clave = If(g?.CurrentItem Is Nothing OrElse String.IsNullOrEmpty(campo), Nothing, Valor(g.CurrentItem, campo))
+            ctx = uc.ObtieneContexto(dcn)
             uc.EstableceDataContext(DataContext, BackGround)
             If clave Is Nothing OrElse g.ItemsSource Is Nothing Then Return
             g.CurrentItem = CType(g.ItemsSource, IEnumerable).Cast(Of Object).FirstOrDefault(Function(x) Equals(Valor(x, campo), clave))

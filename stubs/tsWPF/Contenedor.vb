@@ -238,12 +238,13 @@ Namespace tsWPF
         End Function
 
         ''' <summary>
-        ''' Hooks a grid: a double click on a row gives its cell to Enlazar; the context menu saves, saves as,
+        ''' Hooks a grid: a double click on a row gives its cell to Enlazar (taken from the preview double click, before
+        ''' the cell goes into edit mode and drops the element clicked); the context menu saves, saves as,
         ''' recovers or deletes the layout through the Diseño callback (code: Prefijo.grid name), and the saved
         ''' layout is applied now.
         ''' </summary>
         Sub EnganchaRejilla(g As GridControl, Prefijo As String, Contexto As Func(Of ObjectContext), FuncionDiseño As ApCabLin.Diseño, Enlazar As Action(Of EditGridCellData), Falla As Action(Of Exception))
-            AddHandler g.MouseDoubleClick, Sub(s, e)
+            AddHandler g.PreviewMouseDoubleClick, Sub(s, e)
                                                Try
                                                    Dim c = Celda(g, e)
                                                    If c IsNot Nothing Then Enlazar(c)

@@ -164,18 +164,20 @@ Namespace tsWPF
                                                                                    End Function))
         End Function
 
-        ''' <summary>Reloads the main data (Refrescar), the secondary data and the title.</summary>
+        ''' <summary>Reloads the main data (Refrescar), the secondary data and the title, from a fresh context (ObtieneBD).</summary>
         Public Sub RefrescaUC(Optional Background As Boolean = False, Optional p2 As Boolean = False)
             Protege(Sub()
+                        bd = ObtieneBD()
                         Estado = EstableceDCPrincipal(Background, False, True)
                         EstableceDataContextSecundarios(Background)
                         EstableceTitulo()
                     End Sub)
         End Sub
 
-        ''' <summary>A background reload: the subclass reloads only what it already shows.</summary>
+        ''' <summary>A background reload from a fresh context: the subclass reloads only what it already shows.</summary>
         Private Sub Refresca() Implements IAnfitrion.Refresca
             Protege(Sub()
+                        bd = ObtieneBD()
                         Estado = EstableceDCPrincipal(True, False, False)
                         EstableceDataContextSecundarios(True)
                     End Sub)
