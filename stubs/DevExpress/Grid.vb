@@ -552,18 +552,22 @@ Namespace DevExpress.Xpf.Grid
             If sincronizando OrElse SelectedItems Is Nothing Then Return
             sincronizando = True
             Try
-                Dim elegidos = SelectedItems.Cast(Of Object)().Where(Function(i) Rejilla.Items.Contains(i)).ToList()
-                If Rejilla.SelectionMode = DataGridSelectionMode.Single Then
-                    Rejilla.SelectedItem = elegidos.LastOrDefault()
-                Else
-                    Rejilla.SelectedItems.Clear()
-                    For Each i In elegidos
-                        Rejilla.SelectedItems.Add(i)
-                    Next
-                End If
+                Selecciona(SelectedItems.Cast(Of Object)().Where(Function(i) Rejilla.Items.Contains(i)).ToList())
             Finally
                 sincronizando = False
             End Try
+        End Sub
+
+        ''' <summary>Makes the rows given the grid's selection.</summary>
+        Private Sub Selecciona(elegidos As List(Of Object))
+            If Rejilla.SelectionMode = DataGridSelectionMode.Single Then
+                Rejilla.SelectedItem = elegidos.LastOrDefault()
+            Else
+                Rejilla.SelectedItems.Clear()
+                For Each i In elegidos
+                    Rejilla.SelectedItems.Add(i)
+                Next
+            End If
         End Sub
 
         ' A click on a control inside a row (a cell button, a template button) makes that row current first.
@@ -581,12 +585,7 @@ Namespace DevExpress.Xpf.Grid
             If celda Is Nothing OrElse celda.Column IsNot selector Then Return
             Dim elegidos = Rejilla.SelectedItems.Cast(Of Object)().ToList()
             If Not elegidos.Remove(fila.Item) Then elegidos.Add(fila.Item)
-            Dispatcher.BeginInvoke(DispatcherPriority.Input, New Action(Sub()
-                                                                            Rejilla.UnselectAll()
-                                                                            For Each i In elegidos
-                                                                                Rejilla.SelectedItems.Add(i)
-                                                                            Next
-                                                                        End Sub))
+            Dispatcher.BeginInvoke(DispatcherPriority.Input, New Action(Sub() Selecciona(elegidos)))
         End Sub
 
         ' ---- editing ----
