@@ -1,5 +1,11 @@
 Public Class Comun
     ''' <summary>
+    ''' The user who gets every permission whatever the stored authorizations say: the appSetting
+    ''' "UsuarioAccesoTotal" of the program's config. Empty or missing, no user does.
+    ''' </summary>
+    Friend Shared ReadOnly UsuarioAccesoTotal As String = If(System.Configuration.ConfigurationManager.AppSettings("UsuarioAccesoTotal"), "")
+
+    ''' <summary>
     ''' Precedence is a user-level authorization for the code, then the user's group authorization,
     ''' then no permissions at all. A user-level row replaces the group row completely rather than
     ''' combining with it. When several rows match, the first one wins. It works on lists already
@@ -9,7 +15,7 @@ Public Class Comun
         Dim permisos As New tsWPF.Permisos
         ' This comparison is exact and case-sensitive. The overloads that read the user from the
         ' database lower-case the name before comparing.
-        If Usuario.Usuario = "Rodrigo" Then
+        If Usuario.Usuario = UsuarioAccesoTotal AndAlso UsuarioAccesoTotal <> "" Then
             permisos.Consultar = True
             permisos.Eliminar = True
             permisos.Nuevos = True
@@ -56,7 +62,7 @@ Public Class Comun
     Public Shared Function ObtienePermisos(bd As bdBELTERIA.gestioncacoaEntities, Codigo As String, idUsuario As Integer) As tsWPF.Permisos
         Dim permisos As New tsWPF.Permisos
         ' First throws when idUsuario has no row in usuarios.
-        If (From u In bd.usuarios Where u.idUsuario = idUsuario).First.Usuario.ToLower = "rodrigo" Then
+        If (From u In bd.usuarios Where u.idUsuario = idUsuario).First.Usuario.ToLower = UsuarioAccesoTotal.ToLower AndAlso UsuarioAccesoTotal <> "" Then
             permisos.Consultar = True
             permisos.Eliminar = True
             permisos.Nuevos = True
@@ -109,7 +115,7 @@ Public Class Comun
     ''' </summary>
     Public Shared Function ObtienePermisos(bd As bdBELTERIA.gestioncacoaEntities, idPermiso As Integer?, idUsuario As Integer) As tsWPF.Permisos
         Dim permisos As New tsWPF.Permisos
-        If (From u In bd.usuarios Where u.idUsuario = idUsuario).First.Usuario.ToLower = "rodrigo" Then
+        If (From u In bd.usuarios Where u.idUsuario = idUsuario).First.Usuario.ToLower = UsuarioAccesoTotal.ToLower AndAlso UsuarioAccesoTotal <> "" Then
             permisos.Consultar = True
             permisos.Eliminar = True
             permisos.Nuevos = True
@@ -208,10 +214,10 @@ Public Class Comun
                     Dim ctx As bdBELTERIA.gestioncacoaEntities
                     If bd.GetType Is GetType(bdBELTERIA.gestioncacoaEntities) Then ctx = bd Else ctx = bdBELTERIA.Utilidades.NuevaConexion
                     Dim fichConf As bdBELTERIA.ficherosconfiguracion = Nothing
-                    If ctx.ficherosconfiguracion.Any(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G") Then
-                        fichConf = ctx.ficherosconfiguracion.First(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G")
+                    If ctx.ficherosconfiguracion.Any(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G" And (x.Descripcion Is Nothing OrElse x.Descripcion = "")) Then
+                        fichConf = ctx.ficherosconfiguracion.First(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G" And (x.Descripcion Is Nothing OrElse x.Descripcion = ""))
                     End If
-                    ' Returns Nothing when the user has no stored layout for this code.
+                    ' Returns Nothing when the user has no stored working layout for this code.
                     If fichConf Is Nothing Then Return Nothing Else Return fichConf.Configuracion
                 Case tsWPF.OperacionDiseñoEnum.RECUPERAR
                     Dim f As tsWPF.dxwDiseñoColumnas
@@ -257,7 +263,8 @@ Public Class Comun
                     Dim ctx As bdBELTERIA.gestioncacoaEntities
                     If bd.GetType Is GetType(bdBELTERIA.gestioncacoaEntities) Then ctx = bd Else ctx = bdBELTERIA.Utilidades.NuevaConexion
                     Dim fichConf As List(Of tsWPF.DiseñoGuardado) = Nothing
-                    Dim consulta = From fc In ctx.ficherosconfiguracion Select fc.idFicheroConfiguracion, fc.idUsuario, fc.Descripcion, fc.Codigo Where Codigo = CodigoAplicacion And ((idUsuario.HasValue AndAlso idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario) Or idUsuario Is Nothing)
+                    ' The same designs as RECUPERAR lists: not the working layout, nor other types' rows.
+                    Dim consulta = From fc In ctx.ficherosconfiguracion Select fc.idFicheroConfiguracion, fc.idUsuario, fc.Descripcion, fc.Codigo, fc.Tipo Where Codigo = CodigoAplicacion And Tipo = "USUARIO-G" And ((idUsuario.HasValue AndAlso idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario) Or idUsuario Is Nothing) And Descripcion IsNot Nothing
                     fichConf = (From y In consulta Select New tsWPF.DiseñoGuardado With {.Descripcion = y.Descripcion, .TodosLosUsuarios = Not y.idUsuario.HasValue, .idDiseño = y.idFicheroConfiguracion}).ToList
                     f = New tsWPF.dxwDiseñoColumnas(CodigoAplicacion, DescripcionDiseño, TodosUsuarios, False, fichConf, AddressOf DelegadoEliminarPlantilla)
                     Dim Res = f.ShowDialog
@@ -285,13 +292,13 @@ Public Class Comun
                         ctx.SaveChanges()
                     End If
                     Return Nothing
-                ' Every operation value not handled above deletes the current user's first layout
-                ' row for this code.
+                ' Every operation value not handled above deletes the current user's working layout
+                ' for this code.
                 Case Else
                     Dim ctx As bdBELTERIA.gestioncacoaEntities
                     If bd.GetType Is GetType(bdBELTERIA.gestioncacoaEntities) Then ctx = bd Else ctx = bdBELTERIA.Utilidades.NuevaConexion
-                    If ctx.ficherosconfiguracion.Any(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G") Then
-                        ctx.ficherosconfiguracion.DeleteObject(ctx.ficherosconfiguracion.First(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G"))
+                    If ctx.ficherosconfiguracion.Any(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G" And (x.Descripcion Is Nothing OrElse x.Descripcion = "")) Then
+                        ctx.ficherosconfiguracion.DeleteObject(ctx.ficherosconfiguracion.First(Function(x) x.Codigo = CodigoAplicacion And x.idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario And x.Tipo = "USUARIO-G" And (x.Descripcion Is Nothing OrElse x.Descripcion = "")))
                         ctx.SaveChanges()
                     End If
                     Return Nothing
@@ -377,7 +384,7 @@ Public Class Comun
     End Sub
 
     Friend Shared Sub AbrirUcL(uc As tsWPF.IApLineas, DocumentGroup As DevExpress.Xpf.Docking.DocumentGroup, dcfg As tsl5.Datos.DatosConfiguracionCliente, dcn As tsl5.Datos.DatosConexionCliente, NumeroBD As Integer, dsc As tsl5.Datos.DatosSesionCliente, OtrosParametros As String, Optional EditarEnDobleClick As Boolean = True, Optional FuncionAyuda As tsWPF.ApCabLin.Ayuda = Nothing, Optional FuncionDiseño As tsWPF.ApCabLin.Diseño = Nothing)
-        tsWPF.ApLineas.AbrirUcL(uc, DocumentGroup, dcfg, dcn, dsc, OtrosParametros, EditarEnDobleClick, Nothing, AddressOf Diseño, AddressOf ErrorNoControladoApL, Nothing)
+        tsWPF.ApLineas.AbrirUcL(uc, DocumentGroup, dcfg, dcn, dsc, OtrosParametros, EditarEnDobleClick, FuncionAyuda, FuncionDiseño, AddressOf ErrorNoControladoApL, Nothing)
     End Sub
 
     Friend Shared Sub AbrirAP(ByVal uc As tsWPF.tsUserControl, idAp As String, OtrosParametros As String)

@@ -111,8 +111,8 @@ Public Class ucGruposUsuarios
 
     Private Sub ApLineas_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
 
-        ' Celda and Defecto are not used; the grid's current row always supplies the id.
-        Dim id = CInt(gc.CurrentItem.idGrupo)
+        ' With Defecto the grid's current row supplies the id; otherwise the row of the edited cell does.
+        Dim id = CInt(If(Defecto, gc.CurrentItem, Celda.RowData.Row).idGrupo)
         Dim Detalle As New ucGrupoUsuarios
 
         Dim w = CType(Window.GetWindow(Me), dxwInicio)

@@ -44,6 +44,8 @@ Public Class dxwSeleccionaDepartamentooPersona
     End Sub
 
     Private Sub btAceptar_Click(sender As Object, e As RoutedEventArgs)
+        ' Without a current row there is nothing to accept.
+        If gc.CurrentItem Is Nothing Then Return
         idComponente = CType(gc.CurrentItem, componentesentidades).idComponente
         DialogResult = True
         Close()

@@ -46,6 +46,8 @@ Public Class dxwSeleccionaEntidad
     End Sub
 
     Private Sub btAceptar_Click(sender As Object, e As RoutedEventArgs)
+        ' Without a current row there is nothing to accept.
+        If gc.CurrentItem Is Nothing Then Return
         Ent = CType(gc.CurrentItem, entidades)
 
         DialogResult = True

@@ -101,7 +101,7 @@ Partial Public Class ucCorreo
                 End If
             End With
         Catch ex As Exception
-
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
         End Try
 
 

@@ -83,12 +83,14 @@ Public Class ucCuentaCorreo
             Else
                 Try
                     Dim it As Integer = ValorCampoIndice
-                    ' First throws when no row has this id. The catch then returns Nothing, and in
-                    ' background loads it also removes the tab's panel.
+                    ' First throws when no row has this id. In background loads the catch then
+                    ' removes the tab's panel and returns Nothing; otherwise the error is reported.
                     ir = (From r In bd.cuentascorreo Where r.idCuenta = it).First
                 Catch ex As Exception
                     If BackGround Then
                         Comun.dwi.grupodoc.Items.Remove(apCL.DocPanel)
+                    Else
+                        Throw
                     End If
                 End Try
             End If

@@ -222,14 +222,15 @@ Class ucEntidad
             Else
                 Try
                     Dim id As Integer = CInt(ValorCampoIndice)
-                    ' First throws when no row has this id. Then RE stays Nothing, the access
-                    ' below throws, and the outer Catch rethrows it.
+                    ' First throws when no row has this id. The outer Catch rethrows that error.
                     RE = (From r In bd.entidades Where r.idEntidad = id).First
                 Catch ex As Exception
                     ' A background load that finds no row also removes this screen's panel from
                     ' the document group.
                     If BackGround Then
                         CType(Comun.dwi.grupodoc, DevExpress.Xpf.Docking.LayoutGroup).Items.Remove(Me.apCL.DocPanel)
+                    Else
+                        Throw
                     End If
                 End Try
 
@@ -247,29 +248,29 @@ Class ucEntidad
         End Try
     End Function
     Private Sub EstableceRE(Ent As bdBELTERIA.entidades)
-        ' Only registers of the current organ are listed. The end date is exclusive, so a range
-        ' from day 1 to day 10 includes day 1 and excludes entries dated at midnight on day 10.
+        ' Only registers of the current organ are listed. The end bound is the day after the
+        ' final date, exclusive, so a range from day 1 to day 10 includes the whole of day 10.
         Dim l = From x In bd.remitentesregistroentrada Where x.idComunicante = Ent.idEntidad And x.registroentrada.idOrgano = bdBELTERIA.Utilidades.idOrgano Order By x.registroentrada.FechaEntrada Select x.registroentrada
         If Me.deFechaInicioEntrada.EditValue IsNot Nothing Then
             Dim finicio As Date = Me.deFechaInicioEntrada.EditValue
             l = l.Where(Function(x) x.FechaEntrada >= finicio And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaEntrada)
         End If
         If Me.deFechaFinalEntrada.EditValue IsNot Nothing Then
-            Dim fin As Date = Me.deFechaFinalEntrada.EditValue
+            Dim fin As Date = CDate(Me.deFechaFinalEntrada.EditValue).AddDays(1)
             l = l.Where(Function(x) x.FechaEntrada < fin And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaEntrada)
         End If
         Me.gcRegistrosEntrada.ItemsSource = l.ToList
     End Sub
     Private Sub EstableceRS(Ent As bdBELTERIA.entidades)
-        ' Exit registers are filtered and ordered by FechaCreacion, not by an exit date. The end
-        ' date is exclusive here as well.
+        ' Exit registers are filtered and ordered by FechaCreacion, not by an exit date. The final
+        ' day is included here as well.
         Dim l1 = From x In bd.destinatariosregistrosalida Where x.idComunicante = Ent.idEntidad And x.registrosalida.idOrgano = bdBELTERIA.Utilidades.idOrgano Order By x.registrosalida.FechaCreacion Select x.registrosalida
         If Me.deFechaInicioSalida.EditValue IsNot Nothing Then
             Dim finicio As Date = Me.deFechaInicioSalida.EditValue
             l1 = l1.Where(Function(x) x.FechaCreacion >= finicio And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaCreacion)
         End If
         If Me.deFechaFinalSalida.EditValue IsNot Nothing Then
-            Dim fin As Date = Me.deFechaFinalSalida.EditValue
+            Dim fin As Date = CDate(Me.deFechaFinalSalida.EditValue).AddDays(1)
             l1 = l1.Where(Function(x) x.FechaCreacion < fin And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaCreacion)
         End If
         Me.gcRegistrosSalida.ItemsSource = l1.ToList

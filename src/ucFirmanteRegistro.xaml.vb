@@ -67,10 +67,12 @@ Public Class ucFirmanteRegistro
                                          Where r.idFirmante = idFirmante).First
 
                 Catch ex As Exception
-                    ' A missing or non-numeric id leaves FirmanteRegistro as Nothing; in
-                    ' background loads the tab is also removed.
+                    ' A missing or non-numeric id is reported; in background loads the tab is
+                    ' removed instead and FirmanteRegistro stays Nothing.
                     If Background Then
                         Comun.dwi.grupodoc.Items.Remove(apCL.DocPanel)
+                    Else
+                        Throw
                     End If
                 End Try
 
@@ -113,7 +115,8 @@ Public Class ucFirmanteRegistro
         End If
 
         If deFechaFinalSalida.EditValue IsNot Nothing Then
-            Dim FechaFinal As Date = CDate(deFechaFinalSalida.EditValue)
+            ' The picker gives the final day at 00:00: the bound is the next day, so that day is included.
+            Dim FechaFinal As Date = CDate(deFechaFinalSalida.EditValue).AddDays(1)
             qrs = From x In qrs
                   Where x.FechaCreacion < FechaFinal
                   Order By x.FechaCreacion
@@ -208,15 +211,15 @@ Public Class ucFirmanteRegistro
 
     Private Sub deFechaFinalSalida_EditValueChanged(sender As Object, e As DevExpress.Xpf.Editors.EditValueChangedEventArgs) Handles deFechaFinalSalida.EditValueChanged
         Dim FirmanteRegistro As bdBELTERIA.firmantesregistro = TryCast(DataContext, bdBELTERIA.firmantesregistro)
-        ' Changing either date reloads the record by its id, which re-runs the date filters on the
-        ' list.
-        ObtieneDataContext(If(FirmanteRegistro Is Nothing, Nothing, CObj(FirmanteRegistro.idFirmante)))
+        ' Changing either date re-runs the date filters on the list of the signer in hand, saved
+        ' or new.
+        If FirmanteRegistro IsNot Nothing Then EstableceRS(FirmanteRegistro)
 
     End Sub
 
     Private Sub deFechaInicioSalida_EditValueChanged(sender As Object, e As DevExpress.Xpf.Editors.EditValueChangedEventArgs) Handles deFechaInicioSalida.EditValueChanged
         Dim FirmanteRegistro As bdBELTERIA.firmantesregistro = TryCast(DataContext, bdBELTERIA.firmantesregistro)
-        ObtieneDataContext(If(FirmanteRegistro Is Nothing, Nothing, CObj(FirmanteRegistro.idFirmante)))
+        If FirmanteRegistro IsNot Nothing Then EstableceRS(FirmanteRegistro)
 
     End Sub
 

@@ -64,7 +64,7 @@ Partial Public Class ucGrupoEnumeraciones : Implements IApCabLin
 
 
                 ' Nothing is prefixed when either the typed value or the group code is empty.
-                If e.Value.ToString.Length > 0 And g.Grupo.Length > 0 Then
+                If CStr(e.Value) <> "" AndAlso g.Grupo <> "" Then
 
                     ' Each code gets the group prefix. With group "COL", typing "ABC" stores
                     ' "COL.ABC", and a code already starting with "COL." is kept as is, so editing

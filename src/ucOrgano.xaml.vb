@@ -161,9 +161,9 @@ Public Class ucOrgano
                  Order By x.FechaCreacion
         End If
         If deFechaFinalSalida.EditValue IsNot Nothing Then
-            Dim fechaFinal As Date = deFechaFinalSalida.EditValue
-            ' The end bound is exclusive and the start bound inclusive. An entry created exactly
-            ' at the end value is left out.
+            ' The picker gives the final day at 00:00: the bound is the next day, exclusive, so
+            ' the whole final day is included.
+            Dim fechaFinal As Date = CDate(deFechaFinalSalida.EditValue).AddDays(1)
             rs = From x In rs
                  Where x.FechaCreacion < fechaFinal
                  Order By x.FechaCreacion

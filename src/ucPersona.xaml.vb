@@ -70,7 +70,7 @@ Public Class ucPersona
 
     Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
         cbGrupo.ItemsSource = (From x In bd.gruposusuarios).ToList
-        cbOrgano.ItemsSource = (From x In bd.organos Where x.FechaBaja = Nothing).ToList
+        cbOrgano.ItemsSource = (From x In bd.organos Where x.FechaBaja Is Nothing).ToList
         apCL.ContenedorCL.cbPlantillas.ItemsSource = Comun.ObtienePlantillas(bd, {"GRUPLA.XHTML"})
         Dim permisos = Comun.ObtienePermisos(bd, "AP.ADMINISTRADORES", Utilidades.idusuario)
         If permisos.Otros Then
@@ -200,7 +200,8 @@ Public Class ucPersona
         End If
 
         '' si habia usuario y se le elimina que quite el usuario en la tabla
-        If idUsuario.HasValue And personas.usuarios Is Nothing Then
+        ' Only when no check above has cancelled the save.
+        If idUsuario.HasValue And personas.usuarios Is Nothing And Not Cancelar Then
             Dim com As String = "DELETE FROM Usuarios WHERE idUsuario={0}"
             bd.ExecuteStoreCommand(com, idUsuario.Value)
         Else

@@ -282,11 +282,12 @@ Public Class ucPlantillas
                         If ov.idFichero.HasValue AndAlso (ov.ficheros.Fichero IsNot Nothing) Then
 
                             ' Fichero holds the report layout as UTF-8 text. It is written into a
-                            ' new stream before LoadLayout reads it.
+                            ' new stream, which LoadLayout reads from its start.
                             Dim serialized As String = System.Text.Encoding.UTF8.GetString(ov.ficheros.Fichero)
                             Using sw As StreamWriter = New StreamWriter(New MemoryStream)
                                 sw.Write(serialized)
                                 sw.Flush()
+                                sw.BaseStream.Position = 0
                                 xt.LoadLayout(sw.BaseStream)
                             End Using
 
@@ -530,7 +531,7 @@ Public Class ucPlantillas
 
             End Select
 
-            pc.ficheros.Fichero = pl.ficheros.Fichero
+            pc.ficheros.Fichero = pl.ficheros?.Fichero
             pc.ficheros.FechaCreacion = Now
             pc.ficheros.Descripcion = pc.Descripcion
             ' The file name uses the copy's own new id, not the source's.
@@ -618,9 +619,9 @@ Public Class ucPlantillas
             e.SetError("Nombre de Plantilla  o Codigo ya utilizado")
             Dim erv = New ErrorValidacion("DatosDuplicados", gc, "Nombre de Plantilla  o Codigo ya utilizado", Nothing, DevExpress.XtraEditors.DXErrorProvider.ErrorType.Critical)
             apCL.ErroresValidacion.AgregaError(erv, Nothing)
+        Else
+            bd.SaveChanges()
         End If
-
-        bd.SaveChanges()
 
     End Sub
 

@@ -99,7 +99,7 @@ Public Class ucRegistroEntrada
         cbTipo.ItemsSource = tipos
         cbOrgano.ItemsSource = bd.organos.ToList.Where(Function(x) Utilidades.idOrgano Is Nothing OrElse x.idOrgano = Utilidades.idOrgano).ToList
         cbRemitente.ItemsSource = (From x In bd.entidades
-                                   Where x.FechaBaja = Nothing
+                                   Where x.FechaBaja Is Nothing
                                    Order By x.RazonSocial).ToList
         cbPosicion.ItemsSource = tsl5.DescripcionValor.EnumADescripcionValor(GetType(Comun.Esquinas), Nothing)
         acciones = New List(Of Accion)
@@ -245,15 +245,16 @@ Public Class ucRegistroEntrada
             ' holds the stored values and not the pending edits in bd. These logs are written
             ' before the save they describe.
             If apCL.Estado = EstadosCablin.Editar Then
-                Dim bdPrevio = Utilidades.NuevaConexion(False, False, "", Nothing)
-                Dim rePrevio = (From x In bdPrevio.registroentrada Where x.idRegistroEntrada = re.idRegistroEntrada).First
-                ' The main snapshot's id becomes the idRelacionado of the sender and recipient
-                ' snapshots. ObtieneDataContext finds them by that id and by the names
-                ' "REMITENTESRE" and "DESTINATARIOSRE", so those names must stay identical in both
-                ' places.
-                Dim idLog = logs.GeneraLog(bdPrevio, "REGISTROENTRADA", rePrevio.idRegistroEntrada, Nothing, "REGISTRO_COMPLETO", Serializar(rePrevio))
-                logs.GeneraLog(bdPrevio, "REMITENTESRE", rePrevio.idRegistroEntrada, idLog, "REGISTRO_COMPLETO", Serializar(rePrevio.remitentesregistroentrada.ToList))
-                logs.GeneraLog(bdPrevio, "DESTINATARIOSRE", rePrevio.idRegistroEntrada, idLog, "REGISTRO_COMPLETO", Serializar(rePrevio.destinatariosregent.ToList))
+                Using bdPrevio = Utilidades.NuevaConexion(False, False, "", Nothing)
+                    Dim rePrevio = (From x In bdPrevio.registroentrada Where x.idRegistroEntrada = re.idRegistroEntrada).First
+                    ' The main snapshot's id becomes the idRelacionado of the sender and recipient
+                    ' snapshots. ObtieneDataContext finds them by that id and by the names
+                    ' "REMITENTESRE" and "DESTINATARIOSRE", so those names must stay identical in both
+                    ' places.
+                    Dim idLog = logs.GeneraLog(bdPrevio, "REGISTROENTRADA", rePrevio.idRegistroEntrada, Nothing, "REGISTRO_COMPLETO", Serializar(rePrevio))
+                    logs.GeneraLog(bdPrevio, "REMITENTESRE", rePrevio.idRegistroEntrada, idLog, "REGISTRO_COMPLETO", Serializar(rePrevio.remitentesregistroentrada.ToList))
+                    logs.GeneraLog(bdPrevio, "DESTINATARIOSRE", rePrevio.idRegistroEntrada, idLog, "REGISTRO_COMPLETO", Serializar(rePrevio.destinatariosregent.ToList))
+                End Using
 
                 gcLogs.ItemsSource =
                     From x In bd.logs
@@ -482,7 +483,7 @@ Public Class ucRegistroEntrada
             ' There is no file when no hash is stored and the entry is either unregistered or
             ' registered on or after the organ's FechaInicioRegistro. Entries registered before
             ' that date may lack a hash and still have a file.
-            If ra.SHA256FicheroPendienteFirma.NothingAVacio = "" AndAlso (ra.FechaRegistro Is Nothing OrElse ra.FechaRegistro >= ra.organos.FechaInicioRegistro.Value) Then
+            If ra.SHA256FicheroPendienteFirma.NothingAVacio = "" AndAlso (ra.FechaRegistro Is Nothing OrElse ra.FechaRegistro >= ra.organos.FechaInicioRegistro) Then
                 Throw New Exception("Aún no se ha añadido ningún fichero al registro")
             End If
             If ra.FechaRegistro IsNot Nothing Then

@@ -669,8 +669,8 @@ Public Class ucRegistroSalida
                     fila = tsl5.Utilidades.deserializar(lo.LogXML, GetType(registrosalida))
 
                     If fila.idCorreo IsNot Nothing Then
-                        If bd.logs.Any(Function(x) x.id = fila.idCorreo And x.idRelacionado = lo.idLog And x.Aplicacion = "CORREO") Then
-                            Dim lc = (From x In bd.logs Where x.id = fila.idCorreo And x.idRelacionado = lo.idLog And x.Aplicacion = "CORREO").First
+                        If bd.logs.Any(Function(x) x.id = fila.idRegistroSalida And x.idRelacionado = lo.idLog And x.Aplicacion = "CORREO") Then
+                            Dim lc = (From x In bd.logs Where x.id = fila.idRegistroSalida And x.idRelacionado = lo.idLog And x.Aplicacion = "CORREO").First
                             fila.correos = tsl5.Utilidades.deserializar(lc.LogXML, GetType(correos))
                         End If
                     End If
@@ -822,17 +822,18 @@ Public Class ucRegistroSalida
                 ' (bd2), so it holds the values from before this save and not the pending edits in
                 ' bd.
                 If apCL.Estado = EstadosCablin.Edicion Then
-                    Dim bd2 = bdBELTERIA.Utilidades.NuevaConexion
-                    Dim re2 = (From x In bd2.registrosalida Where x.idRegistroSalida = re.idRegistroSalida).First
-                    ' idLogNuevo is the parent key: the validator, recipient and email snapshots
-                    ' below use it as idRelacionado, which is how ObtieneDataContext finds them
-                    ' when a history entry is opened.
-                    Dim idLogNuevo = bdBELTERIA.logs.GeneraLog(bd2, "REGISTROSALIDA", re2.idRegistroSalida, , "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2))
-                    bdBELTERIA.logs.GeneraLog(bd2, "VALIDADORESREGISTROSALIDA", re2.idRegistroSalida, idLogNuevo, "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2.validadoresregistrosalida.ToList))
-                    bdBELTERIA.logs.GeneraLog(bd2, "DESTINATARIOSRS", re2.idRegistroSalida, idLogNuevo, "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2.destinatariosregistrosalida.ToList))
-                    If re2.idCorreo IsNot Nothing Then
-                        bdBELTERIA.logs.GeneraLog(bd2, "CORREO", re2.idRegistroSalida, idLogNuevo, "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2.correos))
-                    End If
+                    Using bd2 = bdBELTERIA.Utilidades.NuevaConexion
+                        Dim re2 = (From x In bd2.registrosalida Where x.idRegistroSalida = re.idRegistroSalida).First
+                        ' idLogNuevo is the parent key: the validator, recipient and email snapshots
+                        ' below use it as idRelacionado, which is how ObtieneDataContext finds them
+                        ' when a history entry is opened.
+                        Dim idLogNuevo = bdBELTERIA.logs.GeneraLog(bd2, "REGISTROSALIDA", re2.idRegistroSalida, , "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2))
+                        bdBELTERIA.logs.GeneraLog(bd2, "VALIDADORESREGISTROSALIDA", re2.idRegistroSalida, idLogNuevo, "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2.validadoresregistrosalida.ToList))
+                        bdBELTERIA.logs.GeneraLog(bd2, "DESTINATARIOSRS", re2.idRegistroSalida, idLogNuevo, "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2.destinatariosregistrosalida.ToList))
+                        If re2.idCorreo IsNot Nothing Then
+                            bdBELTERIA.logs.GeneraLog(bd2, "CORREO", re2.idRegistroSalida, idLogNuevo, "REGISTRO_COMPLETO", tsl5.Utilidades.Serializar(re2.correos))
+                        End If
+                    End Using
 
                     gcLogs.ItemsSource = (From x In bd.logs Where x.id = re.idRegistroSalida And x.Aplicacion = "REGISTROSALIDA")
                 End If

@@ -118,9 +118,9 @@ Public Class ucRegistrosEntrada
 
         Dim el As Integer = 0
         Dim o(0) As Object
-        ' Building the query is retried up to four times in the foreground; after that rq is
-        ' cleared and the method returns Nothing. In the background the first error is rethrown to
-        ' the caller. The query itself only runs at ToList, outside the loop.
+        ' Building the query is tried up to four times in the foreground; the fourth error is
+        ' rethrown to the caller, as the first one is in the background. The query itself only
+        ' runs at ToList, outside the loop.
         Do
             Try
                 If Utilidades.idOrgano.HasValue = True Then
@@ -192,8 +192,7 @@ Public Class ucRegistrosEntrada
                 If Background Then Throw
                 el += 1
                 If el > 3 Then
-                    rq = Nothing
-                    Exit Do
+                    Throw
                 End If
             End Try
         Loop

@@ -106,10 +106,13 @@ Public Class ucTipoRegSal
 
 
     Private Sub EstableceRemitentes(tre As tiposregistrosalida)
+        ' The signers and selection of the record or organo shown before are dropped first.
+        Me.gcValidadores.ItemsSource = Nothing
+        Me.gcValidadores.SelectedItems.Clear()
         ' Si ha sido seleccionado
         If tre.idOrgano IsNot Nothing Then
             ' Signers are those whose person belongs to the chosen organo; with no organo chosen,
-            ' the validators grid is left as it is.
+            ' the validators grid stays empty.
             Dim lks As List(Of firmantesregistro) = Me.bd.firmantesregistro.Where(Function(x) x.personas.idOrgano = tre.idOrgano.Value).ToList
             Dim ks2 As IOrderedEnumerable(Of firmantesregistro) = lks.OrderBy(Function(x) x.ApellidosNombre)
 
@@ -173,7 +176,6 @@ Public Class ucTipoRegSal
 
     Private Sub btBuscaDepartamento_Click(sender As Object, e As RoutedEventArgs)
         Dim x As tiposregistrosalida = Me.apCL.DataContext
-        Dim frm2 As New dxwSeleccionaEntidad(bd, Ents)
         Dim d As destinatariostiposregistrosalida = Me.gcdestinatarios.CurrentItem
 
         If d IsNot Nothing Then

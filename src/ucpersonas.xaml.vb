@@ -32,7 +32,7 @@ Public Class ucpersonas
             ' those who left.
             If Not cbPersonalBaja.IsChecked Then
                 _personas = (From x In bd.personas
-                             Where x.FechaBaja = Nothing
+                             Where x.FechaBaja Is Nothing
                              Order By x.Apellidos, x.Nombre).ToList
             Else
                 _personas = (From p In bd.personas

@@ -25,12 +25,12 @@ Public Class ObtienePermisosTests
     Private ReadOnly ana As New usuarios With {.idUsuario = 7, .Usuario = "ana", .idGrupo = 3}
 
     <Fact>
-    Public Sub ElUsuarioDeAccesoTotalLoPuedeTodoSinFilas()
-        Dim p = Comun.ObtienePermisos(New usuarios With {.idUsuario = 1, .Usuario = "Rodrigo"}, New List(Of autorizacionesusuarios), New List(Of autorizacionesgrupos), "AP.PERSONAS", 1)
-        Assert.True(p.Consultar And p.Nuevos And p.Modificar And p.Eliminar And p.Impresion And p.Exportar And p.Otros)
-        ' The name is compared exactly: another case is an ordinary user with no rows.
-        Dim q = Comun.ObtienePermisos(New usuarios With {.idUsuario = 1, .Usuario = "rodrigo"}, New List(Of autorizacionesusuarios), New List(Of autorizacionesgrupos), "AP.PERSONAS", 1)
-        Assert.False(q.Consultar Or q.Nuevos Or q.Exportar)
+    Public Sub SinUsuarioDeAccesoTotalEnLaConfiguracionNingunNombreLoPuedeTodo()
+        ' The config has no "UsuarioAccesoTotal": a user with no rows gets nothing, whatever its name.
+        For Each nombre In {"Rodrigo", "rodrigo", ""}
+            Dim p = Comun.ObtienePermisos(New usuarios With {.idUsuario = 1, .Usuario = nombre}, New List(Of autorizacionesusuarios), New List(Of autorizacionesgrupos), "AP.PERSONAS", 1)
+            Assert.False(p.Consultar Or p.Nuevos Or p.Modificar Or p.Eliminar Or p.Impresion Or p.Exportar Or p.Otros)
+        Next
     End Sub
 
     <Fact>
