@@ -714,7 +714,7 @@ Public Class ucRegistroSalida
                 ' is Nothing, the organ falls back to the first one.
                 If ValorCampoIndice Is Nothing Then
                     fila = New registrosalida
-                    fila.PosicionSello = 2
+                    fila.PosicionSello = Comun.Esquinas.SUPERIOR_IZQUIERDA
                     fila.FechaDocumento = AhoraMysql(bd)
                     fila.FechaCreacion = fila.FechaDocumento
                     fila.IncluirCodigoVerificacion = False
