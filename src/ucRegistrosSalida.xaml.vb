@@ -253,8 +253,8 @@ Public Class ucRegistrosSalida
                         Case "verdocumento"
                             ' The grid row comes from the view, while the viewer takes the
                             ' registrosalida entity, so that entity is loaded by id.
-                            Dim ReistroSalidaCompleto = bd.registrosalida.First(Function(x) x.idRegistroSalida = r.idRegistroSalida)
-                            ucRegistroSalida.VisualizaDocumento(bd, ReistroSalidaCompleto)
+                            Dim RegistroSalidaCompleto = bd.registrosalida.First(Function(x) x.idRegistroSalida = r.idRegistroSalida)
+                            ucRegistroSalida.VisualizaDocumento(bd, RegistroSalidaCompleto)
                         Case "idficheroacuserecibo"
                             If r.idFicheroAcuseRecibo.HasValue Then
                                 Dim d = bd.ficheros.First(Function(x) x.idFichero = r.idFicheroAcuseRecibo.Value)
