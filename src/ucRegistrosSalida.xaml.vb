@@ -193,8 +193,8 @@ Public Class ucRegistrosSalida
             If EsValidador Then
                 Return iqrs.ToList
             Else
-                Dim correq = bdBELTERIA.Utilidades.OrganosAutorizados.ToArray
-                Return iqrs.Where(Function(X) correq.Contains(X.idOrgano)).ToList
+                Dim idsOrganos = bdBELTERIA.Utilidades.OrganosAutorizados.ToArray
+                Return iqrs.Where(Function(X) idsOrganos.Contains(X.idOrgano)).ToList
             End If
         Catch ex As Exception
             Comun.ErrorNoControladoAp(Me, ex)
