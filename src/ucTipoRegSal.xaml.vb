@@ -113,16 +113,16 @@ Public Class ucTipoRegSal
         If tre.idOrgano IsNot Nothing Then
             ' Signers are those whose person belongs to the chosen organo; with no organo chosen,
             ' the validators grid stays empty.
-            Dim lks As List(Of firmantesregistro) = Me.bd.firmantesregistro.Where(Function(x) x.personas.idOrgano = tre.idOrgano.Value).ToList
-            Dim ks2 As IOrderedEnumerable(Of firmantesregistro) = lks.OrderBy(Function(x) x.ApellidosNombre)
+            Dim lfirmantes As List(Of firmantesregistro) = Me.bd.firmantesregistro.Where(Function(x) x.personas.idOrgano = tre.idOrgano.Value).ToList
+            Dim firmantes As IOrderedEnumerable(Of firmantesregistro) = lfirmantes.OrderBy(Function(x) x.ApellidosNombre)
 
             ' The grid and the selection below both enumerate the same materialised list, so the
             ' rows added to SelectedItems are the very objects the grid shows.
-            Me.gcValidadores.ItemsSource = ks2
+            Me.gcValidadores.ItemsSource = firmantes
 
             For Each v As validadorestiposregistrosalida In tre.validadorestiposregistrosalida
-                If ks2.Any(Function(x) x.idFirmante = v.idFirmante) Then
-                    Me.gcValidadores.SelectedItems.Add(ks2.First(Function(x) x.idFirmante = v.idFirmante))
+                If firmantes.Any(Function(x) x.idFirmante = v.idFirmante) Then
+                    Me.gcValidadores.SelectedItems.Add(firmantes.First(Function(x) x.idFirmante = v.idFirmante))
                 End If
             Next
         End If
