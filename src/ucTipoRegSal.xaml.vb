@@ -64,44 +64,44 @@ Public Class ucTipoRegSal
     End Function
 
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
-        Dim ks As tiposregistrosalida
+        Dim tre As tiposregistrosalida
 
-        ks = Me.apCL.DataContext
-        Return ks.Descripcion
+        tre = Me.apCL.DataContext
+        Return tre.Descripcion
 
     End Function
 
 
     Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
-        Dim ks As tiposregistrosalida = Me.apCL.DataContext
+        Dim tre As tiposregistrosalida = Me.apCL.DataContext
 
         ' Organos that have been dropped are hidden, except the one this record already uses, so
         ' an existing record still shows its value.
-        Me.cbOrgano.ItemsSource = Me.bd.organos.Where(Function(x) x.FechaBaja Is Nothing OrElse x.idOrgano = ks.idOrgano).ToList
+        Me.cbOrgano.ItemsSource = Me.bd.organos.Where(Function(x) x.FechaBaja Is Nothing OrElse x.idOrgano = tre.idOrgano).ToList
 
         Me.cbDestinatario.ItemsSource = Me.bd.entidades.Where(Function(X) X.FechaBaja Is Nothing).OrderBy(Function(x) x.RazonSocial).ToList
     End Sub
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim ks As tiposregistrosalida
+        Dim tre As tiposregistrosalida
 
 
         If ValorCampoIndice Is Nothing Then
-            ks = New tiposregistrosalida
+            tre = New tiposregistrosalida
             ' A new type starts with today's date, without time, as its FechaAlta.
-            ks.FechaAlta = Now.Date
+            tre.FechaAlta = Now.Date
         Else
             Dim idTipo As Integer = ValorCampoIndice
             ' First throws if no type has this id.
-            ks = Me.bd.tiposregistrosalida.First(Function(x) x.idTipoRegistroSalida = idTipo)
+            tre = Me.bd.tiposregistrosalida.First(Function(x) x.idTipoRegistroSalida = idTipo)
         End If
         ' Binding to the entity's own collection means rows added in the grid become recipients of
         ' this type.
-        Me.gcdestinatarios.ItemsSource = ks.destinatariostiposregistrosalida
+        Me.gcdestinatarios.ItemsSource = tre.destinatariostiposregistrosalida
 
-        EstableceRemitentes(ks)
+        EstableceRemitentes(tre)
 
-        Return ks
+        Return tre
     End Function
 
 
@@ -234,7 +234,7 @@ Public Class ucTipoRegSal
             Dim cp As PropiedadesTS = sender.parent.propiedadests
 
             If cp IsNot Nothing Then
-                Dim ks As tiposregistrosalida = Me.apCL.DataContext
+                Dim tre As tiposregistrosalida = Me.apCL.DataContext
             End If
         Catch ex As Exception
             DXMessageBox.Show(ex.Message, "Error")
@@ -244,14 +244,14 @@ Public Class ucTipoRegSal
 
     Private Sub apCL_CampoActualizado(sender As Object, e As System.Windows.Data.DataTransferEventArgs) Handles apCL.CampoActualizado
         Try
-            Dim ks As tiposregistrosalida = Me.apCL.DataContext
+            Dim tre As tiposregistrosalida = Me.apCL.DataContext
             Dim tsc As tsLayoutItem
 
             tsc = sender.parent
             Select Case tsc.PropiedadesTS.NombreCampo.ToLower
                 Case "idorgano"
                     ' Changing the organo reloads the signers that can be chosen as validators.
-                    EstableceRemitentes(ks)
+                    EstableceRemitentes(tre)
                 Case Else
 
             End Select
