@@ -164,7 +164,7 @@ Public Class ucFirmanteRegistro
 
         ' Names are lowered so they match the lowercase literals below.
         nombreGrid = CType(Celda.View.DataControl, DevExpress.Xpf.Grid.GridControl).Name.ToLower
-        nombreColumna = CType(Celda.Column, DevExpress.Xpf.Grid.GridColumn).FieldName.ToLower
+        nombreColumna = Celda.Column.FieldName.ToLower
 
         Select Case nombreGrid
             Case "gcregistrossalida"

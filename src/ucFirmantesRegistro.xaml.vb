@@ -95,7 +95,7 @@ Partial Public Class ucFirmantesRegistro : Implements IApLineas
     Private Sub ApLineas_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
         ' The row that was double-clicked is the one opened for editing. Nuevo makes the same call
         ' with Nothing as the id, which opens an empty record.
-        Dim id = CType(CType(gc.CurrentItem, Object).idFirmante, Integer)
+        Dim id = CType(gc.CurrentItem.idFirmante, Integer)
         Dim uc = New ucFirmanteRegistro
         Dim w = DirectCast(Window.GetWindow(Me), dxwInicio)
 
