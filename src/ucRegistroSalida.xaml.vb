@@ -957,7 +957,6 @@ Public Class ucRegistroSalida
                         DXSplashScreen.Show(Of SplashScreenJalberen)(WindowStartupLocation.CenterScreen)
                         DXSplashScreen.SetState("Enviando fichero al servidor ...")
                         Dim rutaFTP = "SALIDA/" + re.idRegistroSalida.ToString + ".pdf"
-                        Dim idcorreo = 0
                         ' Storing the returned hash marks the file as pending signature. That
                         ' stops the prompt on later saves and lets VisualizaDocumento find the
                         ' file under SALIDA/<id>.pdf.

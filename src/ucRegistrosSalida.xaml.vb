@@ -112,7 +112,6 @@ Public Class ucRegistrosSalida
         Return p
     End Function
     Public Function ObtieneRegistrosSalida(TextoBusqueda As String, FechaInicial As Date?, FechaFinal As Date?, BuscarEnContenidoPDF As Boolean, Background As Boolean) As List(Of v_registrosalidaextendido)
-        Dim l As New List(Of v_registrosalidaextendido)
         Dim iqRegistrosSalida As IQueryable(Of v_registrosalidaextendido)
         Dim iqRegistrosSalidaIds As IQueryable(Of v_registrosalidaextendido)
         Dim Pasadas As Integer = 0
