@@ -118,7 +118,7 @@ Public Class ucRegistroEntrada
                 nv = New registroentrada()
                 nv.FechaEntrada = bbdd.AhoraMysql(bd)
                 nv.FechaDocumento = nv.FechaEntrada
-                nv.PosicionSello = 3
+                nv.PosicionSello = Comun.Esquinas.SUPERIOR_DERECHA
                 If Utilidades.idOrgano Is Nothing Then
                     nv.organos = bd.organos.First
                     nv.idOrgano = nv.organos.idOrgano
