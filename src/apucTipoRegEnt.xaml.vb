@@ -261,7 +261,7 @@ Public Class ucTipoRegEnt
 
 
     Private Sub tvRemitentes_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles tvRemitentes.CellValueChanged
-        Dim NombreColumna As String = (CType(e, CellValueEventArgs)).Column.FieldName.ToLower
+        Dim NombreColumna As String = e.Column.FieldName.ToLower
         Select Case NombreColumna
             Case "idcomunicante"
                 Dim dre As remitentestiposregistroentrada = e.Row
