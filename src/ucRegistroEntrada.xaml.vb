@@ -384,7 +384,7 @@ Public Class ucRegistroEntrada
                     Dim mb = DXMessageBox.Show("Esta acción no se podrá deshacer. ¿Desea continuar?", "Atención", MessageBoxButton.YesNo)
                     If mb <> MessageBoxResult.Yes Then Return
 
-                    Dim re_a_anular = New registroentrada() With {.FechaAnulacion = Nothing, .FechaDocumento = re.FechaDocumento, .FechaRegistro = Nothing,
+                    Dim re_nuevo = New registroentrada() With {.FechaAnulacion = Nothing, .FechaDocumento = re.FechaDocumento, .FechaRegistro = Nothing,
                                                                    .FechaEntrada = bbdd.AhoraMysql(bd),
                                                                    .FechaPreparacion = Nothing,
                                                                    .FechaUltimaModificacion = bbdd.AhoraMysql(bd),
@@ -395,27 +395,27 @@ Public Class ucRegistroEntrada
 
                     ' The replacement is saved first so its store-generated idRegistroEntrada
                     ' exists before the original is linked to it.
-                    bd.AddToregistroentrada(re_a_anular)
+                    bd.AddToregistroentrada(re_nuevo)
                     bd.SaveChanges()
 
-                    re.idRegistroCorregido = re_a_anular.idRegistroEntrada
+                    re.idRegistroCorregido = re_nuevo.idRegistroEntrada
                     re.FechaAnulacion = bbdd.AhoraMysql(bd)
                     ' Senders and recipients are copied into new rows rather than moved, so the
                     ' annulled entry keeps its own lists.
                     For Each remitente In re.remitentesregistroentrada
-                        Dim rem_a_anular As New remitentesregistroentrada
-                        rem_a_anular.idComunicante = remitente.idComunicante
-                        rem_a_anular.idDepartamentoOPersona = remitente.idDepartamentoOPersona
-                        rem_a_anular.Telefono = remitente.Telefono
-                        rem_a_anular.Email = remitente.Email
-                        re_a_anular.remitentesregistroentrada.Add(rem_a_anular)
+                        Dim rem_nuevo As New remitentesregistroentrada
+                        rem_nuevo.idComunicante = remitente.idComunicante
+                        rem_nuevo.idDepartamentoOPersona = remitente.idDepartamentoOPersona
+                        rem_nuevo.Telefono = remitente.Telefono
+                        rem_nuevo.Email = remitente.Email
+                        re_nuevo.remitentesregistroentrada.Add(rem_nuevo)
 
                     Next
                     For Each des In re.destinatariosregent
-                        Dim des_a_anular As New destinatariosregent
-                        des_a_anular.idPersona = des.idPersona
-                        des_a_anular.CorreoElectronico = des.CorreoElectronico
-                        re_a_anular.destinatariosregent.Add(des_a_anular)
+                        Dim des_nuevo As New destinatariosregent
+                        des_nuevo.idPersona = des.idPersona
+                        des_nuevo.CorreoElectronico = des.CorreoElectronico
+                        re_nuevo.destinatariosregent.Add(des_nuevo)
                     Next
 
 
@@ -424,7 +424,7 @@ Public Class ucRegistroEntrada
                     apCL.RefrescaUC(False, False)
                     Dim uccl = New ucRegistroEntrada()
                     Dim vp = DirectCast(Window.GetWindow(Me), dxwInicio)
-                    AbrirUcCL(uccl, vp.grupodoc, Nothing, apCL.dcfg, apCL.dcn, 0, apCL.dsc, apCL.OtrosParametros, re_a_anular.idRegistroEntrada, True)
+                    AbrirUcCL(uccl, vp.grupodoc, Nothing, apCL.dcfg, apCL.dcn, 0, apCL.dsc, apCL.OtrosParametros, re_nuevo.idRegistroEntrada, True)
 
             End Select
         Catch ex As Exception
