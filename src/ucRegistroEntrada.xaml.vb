@@ -842,20 +842,20 @@ Public Class ucRegistroEntrada
     Private Sub btBuscarEntidad_Click(sender As Object, e As Windows.RoutedEventArgs)
         Dim ws = New dxwSeleccionaEntidad(bd, Ents)
         Dim re = DirectCast(apCL.DataContext, registroentrada)
-        Dim re1 = DirectCast(gcRemitentes.CurrentItem, remitentesregistroentrada)
+        Dim remitente = DirectCast(gcRemitentes.CurrentItem, remitentesregistroentrada)
         If ws.ShowDialog Then
             ' With no current row, the chosen entity starts a new sender.
-            If re1 Is Nothing Then
-                re1 = New remitentesregistroentrada()
-                re.remitentesregistroentrada.Add(re1)
+            If remitente Is Nothing Then
+                remitente = New remitentesregistroentrada()
+                re.remitentesregistroentrada.Add(remitente)
             End If
 
-            re1.idComunicante = ws.Ent.idEntidad
-            re1.entidades = ws.Ent
-            re1.Telefono = re1.entidades.Telefono1.NothingAVacio
-            re1.Email = re1.entidades.Email.NothingAVacio
-            re1.idDepartamentoOPersona = Nothing
-            re1.componentesentidades = Nothing
+            remitente.idComunicante = ws.Ent.idEntidad
+            remitente.entidades = ws.Ent
+            remitente.Telefono = remitente.entidades.Telefono1.NothingAVacio
+            remitente.Email = remitente.entidades.Email.NothingAVacio
+            remitente.idDepartamentoOPersona = Nothing
+            remitente.componentesentidades = Nothing
             Dim tv = CType(gcRemitentes.View, TableView)
             tv.CommitEditing()
             gcRemitentes.RefreshData()
@@ -864,10 +864,10 @@ Public Class ucRegistroEntrada
     End Sub
 
     Private Sub btEliminaDepartamento_Click(sender As Object, e As Windows.RoutedEventArgs)
-        Dim re1 = DirectCast(gcRemitentes.CurrentItem, remitentesregistroentrada)
-        If re1 IsNot Nothing Then
-            re1.idDepartamentoOPersona = Nothing
-            re1.componentesentidades = Nothing
+        Dim remitente = DirectCast(gcRemitentes.CurrentItem, remitentesregistroentrada)
+        If remitente IsNot Nothing Then
+            remitente.idDepartamentoOPersona = Nothing
+            remitente.componentesentidades = Nothing
 
             Dim tv = CType(gcRemitentes.View, TableView)
             tv.CommitEditing()
@@ -880,15 +880,15 @@ Public Class ucRegistroEntrada
     Private Sub btBuscaDepartamento_Click(sender As Object, e As Windows.RoutedEventArgs)
         Dim re = DirectCast(apCL.DataContext, registroentrada)
         Dim ws = New dxwSeleccionaEntidad(bd, Ents)
-        Dim re1 = DirectCast(gcRemitentes.CurrentItem, remitentesregistroentrada)
-        If re1 IsNot Nothing Then
-            Dim ws1 As New dxwSeleccionaDepartamentooPersona(bd, re1.idComunicante)
+        Dim remitente = DirectCast(gcRemitentes.CurrentItem, remitentesregistroentrada)
+        If remitente IsNot Nothing Then
+            Dim ws1 As New dxwSeleccionaDepartamentooPersona(bd, remitente.idComunicante)
             If ws1.ShowDialog Then
 
                 Dim ce = (From x In bd.componentesentidades
                           Where x.idComponente = ws1.idComponente).First
-                re1.idDepartamentoOPersona = ce.idComponente
-                re1.componentesentidades = ce
+                remitente.idDepartamentoOPersona = ce.idComponente
+                remitente.componentesentidades = ce
                 Dim tv = CType(gcRemitentes.View, TableView)
                 tv.CommitEditing()
                 gcRemitentes.RefreshData()
@@ -900,22 +900,22 @@ Public Class ucRegistroEntrada
         Dim nombrecampo = e.Column.FieldName.ToLower
         Select Case nombrecampo
             Case "idcomunicante"
-                Dim re1 = DirectCast(e.Row, remitentesregistroentrada)
+                Dim remitente = DirectCast(e.Row, remitentesregistroentrada)
                 ' Department, phone and email belong to the previous entity, so they are cleared
                 ' when the entity changes.
-                re1.idDepartamentoOPersona = Nothing
-                re1.componentesentidades = Nothing
-                re1.Telefono = ""
-                re1.Email = ""
+                remitente.idDepartamentoOPersona = Nothing
+                remitente.componentesentidades = Nothing
+                remitente.Telefono = ""
+                remitente.Email = ""
         End Select
     End Sub
 
 
     Private Sub tvRemitentes_ValidateRow(sender As Object, e As GridRowValidationEventArgs) Handles tvRemitentes.ValidateRow
-        Dim re = DirectCast(e.Row, remitentesregistroentrada)
-        If re IsNot Nothing Then
+        Dim remitente = DirectCast(e.Row, remitentesregistroentrada)
+        If remitente IsNot Nothing Then
             ' An empty email is allowed; only a non-empty one must be valid.
-            If re.Email.NothingAVacio <> "" AndAlso re.Email.EsEmailValido = False Then
+            If remitente.Email.NothingAVacio <> "" AndAlso remitente.Email.EsEmailValido = False Then
                 DXMessageBox.Show("La dirección de correo es incorrecta", "Error")
                 e.SetError("La dirección de correo es incorrecta")
                 e.IsValid = False
