@@ -203,10 +203,10 @@ Public Class ucTipoRegEnt
     End Sub
 
     Private Sub btEliminaDepartamento_Click(sender As Object, e As RoutedEventArgs)
-        Dim Re As remitentestiposregistroentrada = gcRemitentes.CurrentItem
-        If Re IsNot Nothing Then
-            Re.idDepartamentoOPersona = Nothing
-            Re.componentesentidades = Nothing
+        Dim dre As remitentestiposregistroentrada = gcRemitentes.CurrentItem
+        If dre IsNot Nothing Then
+            dre.idDepartamentoOPersona = Nothing
+            dre.componentesentidades = Nothing
             Dim tv As TableView = gcRemitentes.View
             tv.CommitEditing()
         End If
