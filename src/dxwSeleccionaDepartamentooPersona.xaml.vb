@@ -14,7 +14,7 @@ Public Class dxwSeleccionaDepartamentooPersona
     ''' </summary>
     Friend idComponente As Integer
 
-    Private Sub dxwAgregar_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub dxwSeleccionaDepartamentooPersona_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Try
             Try
                 ' Deferred query: only components of the given entity that have no FechaBaja.

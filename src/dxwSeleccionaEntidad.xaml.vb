@@ -14,7 +14,7 @@ Public Class dxwSeleccionaEntidad
     ''' </summary>
     Friend Ent As entidades
 
-    Private Sub dxwAgregar_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub dxwSeleccionaEntidad_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Try
             ' Without a supplied list, all entities without FechaBaja are loaded; a supplied list
             ' is shown as is, unfiltered.
