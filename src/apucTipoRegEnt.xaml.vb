@@ -128,8 +128,6 @@ Public Class ucTipoRegEnt
                     .idPersona = rec.idPersona
                     .ApellidosNombre = rec.ApellidosNombre
                     .CorreoElectronico = rec.CorreoElectronico
-                    Dim dr As destinatariostiporegent
-                    If des.Any(Function(x) x.idPersona = rec.idPersona) Then dr = des.First(Function(x) x.idPersona = rec.idPersona)
                 End With
                 lista.Add(drre)
             Next

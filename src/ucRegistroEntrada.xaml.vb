@@ -721,10 +721,6 @@ Public Class ucRegistroEntrada
                     .ApellidosNombre = d.ApellidosNombre
                     .CorreoElectronico = d.CorreoElectronico
                 End With
-                Dim dt As destinatariostiporegent
-                If DestinatariosTiposRegistro.Any(Function(x) x.idPersona = d.idPersona) Then
-                    dt = DestinatariosTiposRegistro.First(Function(x) x.idPersona = d.idPersona)
-                End If
 
 
                 ListaDestinatarios.Add(dl)
