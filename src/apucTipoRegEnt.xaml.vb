@@ -115,7 +115,6 @@ Public Class ucTipoRegEnt
             Dim des As List(Of destinatariostiporegent)
             des = re.destinatariostiporegent.ToList
 
-            Dim IdRec = (From r In des Select r.idPersona).ToList()
             PersonasConsulta = (From r In des Select r.personas).ToList()
             ' Keeps already assigned recipients even if they have left the body or stopped
             ' signing. Union lists a person who is both assigned and an active signer once, since

@@ -333,7 +333,6 @@ Public Class ucRegistroEntrada
                             ' VisualizaDocumentoOriginal and VisualizaDocumento look while an
                             ' entry has no NumeroRegistro. The paths must stay in sync.
                             Dim rutaFTP = "ENTRADA/" & re.idRegistroEntrada.ToString & ".pdf"
-                            Dim VersionFichero = 0
                             ' The hash returned by the upload is stored with the entry.
                             ' FechaPreparacion marks the entry as prepared, which stops this flow
                             ' from running again.
