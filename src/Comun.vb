@@ -208,7 +208,6 @@ Public Class Comun
     ''' </summary>
     Friend Shared Function Diseño(bd As System.Data.Objects.ObjectContext, Operacion As tsWPF.OperacionDiseñoEnum, CodigoAplicacion As String, ByRef DescripcionDiseño As String, ByRef TodosUsuarios As Boolean, DiseñoActual() As Byte) As Byte()
         Try
-            Dim IncluirTodosLosUsuarios = TodosUsuarios
             Select Case Operacion
                 Case tsWPF.OperacionDiseñoEnum.DESERIALIZAGRID
                     Dim ctx As bdBELTERIA.gestioncacoaEntities
@@ -332,7 +331,6 @@ Public Class Comun
             ' The sending account is the cuentascorreo row with this Codigo. First throws if that
             ' row is missing, and the catch below handles it.
             Dim cta = (From c In bd.cuentascorreo Where c.Codigo = "JALBEREN").First
-            Dim Adjunto() As Byte = Nothing
             GeneraRegistroCorreo(bd, "Mensaje Automático. Error en " & Rutina, Cuerpo, cta, "errores@proveedor.example")
         Catch exe As Exception
             DevExpress.Xpf.Core.DXMessageBox.Show(exe.Message & vbCrLf & exe.StackTrace, "Error Generando Correo Excepcion")
@@ -345,7 +343,6 @@ Public Class Comun
     ''' </summary>
     Friend Shared Sub GeneraRegistroCorreo(bd As bdBELTERIA.gestioncacoaEntities, Asunto As String, Cuerpo As String, cuenta As bdBELTERIA.cuentascorreo, Destinatario As String)
         Try
-            Dim CuerpoHTML = ""
             Dim CorreoRegistro As New bdBELTERIA.correos
             With CorreoRegistro
                 .Asunto = Asunto
