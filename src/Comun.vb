@@ -228,8 +228,7 @@ Public Class Comun
                     Dim consulta = From fc In ctx.ficherosconfiguracion Select fc.idFicheroConfiguracion, fc.idUsuario, fc.Descripcion, fc.Codigo, fc.Tipo Where (Codigo = CodigoAplicacion And Tipo = "USUARIO-G") And (idUsuario Is Nothing OrElse idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario) And Descripcion IsNot Nothing
                     fichConf = (From y In consulta Select New tsWPF.DiseñoGuardado With {.Descripcion = y.Descripcion, .TodosLosUsuarios = Not y.idUsuario.HasValue, .idDiseño = y.idFicheroConfiguracion}).ToList
                     f = New tsWPF.dxwDiseñoColumnas(CodigoAplicacion, DescripcionDiseño, TodosUsuarios, True, fichConf, AddressOf DelegadoEliminarPlantilla)
-                    Dim Res = f.ShowDialog
-                    If Res Then
+                    If f.ShowDialog Then
                         Dim fc2 = ctx.ficherosconfiguracion.First(Function(x) x.idFicheroConfiguracion = f._IdDiseño)
                         TodosUsuarios = f._TodosLosUsuarios
                         DescripcionDiseño = f._Descripcion
@@ -266,8 +265,7 @@ Public Class Comun
                     Dim consulta = From fc In ctx.ficherosconfiguracion Select fc.idFicheroConfiguracion, fc.idUsuario, fc.Descripcion, fc.Codigo, fc.Tipo Where Codigo = CodigoAplicacion And Tipo = "USUARIO-G" And ((idUsuario.HasValue AndAlso idUsuario = bdBELTERIA.Utilidades.dsc.idUsuario) Or idUsuario Is Nothing) And Descripcion IsNot Nothing
                     fichConf = (From y In consulta Select New tsWPF.DiseñoGuardado With {.Descripcion = y.Descripcion, .TodosLosUsuarios = Not y.idUsuario.HasValue, .idDiseño = y.idFicheroConfiguracion}).ToList
                     f = New tsWPF.dxwDiseñoColumnas(CodigoAplicacion, DescripcionDiseño, TodosUsuarios, False, fichConf, AddressOf DelegadoEliminarPlantilla)
-                    Dim Res = f.ShowDialog
-                    If Res Then
+                    If f.ShowDialog Then
                         TodosUsuarios = f._TodosLosUsuarios
                         DescripcionDiseño = f._Descripcion
                         Dim fc As bdBELTERIA.ficherosconfiguracion
