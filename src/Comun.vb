@@ -420,7 +420,7 @@ Public Class Comun
         ' server data path plus "REGISTRO\" plus the temporary name, with "/" turned into "\". For
         ' example, "2024/a.pdf" becomes "...REGISTRO\2024\a.pdf.tmp".
         Dim RutaSFTP = (From x In bd.enumeraciones Where x.Codigo = "CONF.RUTADATOS").First.ValorAlfabeticoLargo & "REGISTRO\" & FicheroDestinoOrigen.Replace("/", "\")
-8:      Try
+Reintento: Try
             Dim sftp = bdBELTERIA.Utilidades.ConfiguraFTP(bd)
             tsFluentFTP.ftp.EnviaFichero(FicheroOrigen, FicheroDestinoOrigen, sftp)
             Dim wcfBELTERIA = bdBELTERIA.Utilidades.ObtieneWCFCACOAInterno
@@ -444,7 +444,7 @@ Public Class Comun
             nIntentos += 1
             If nIntentos > 5 Then Throw
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Enviando fichero al servidor. Intento nº " & nIntentos.ToString)
-            GoTo 8
+            GoTo Reintento
         End Try
     End Function
 
