@@ -91,9 +91,9 @@ Public Class ucPlantillas
 
         ' Oculta de Cabeceras los elementos que no se usan en esta pantalla.
 
-        CType(apCL.ContenedorCL.btNuevo, BarItem).IsVisible = False
-        CType(apCL.ContenedorCL.siEstado, BarItem).IsVisible = False
-        CType(apCL.ContenedorCL.btGuardar, BarItem).IsVisible = False
+        apCL.ContenedorCL.btNuevo.IsVisible = False
+        apCL.ContenedorCL.siEstado.IsVisible = False
+        apCL.ContenedorCL.btGuardar.IsVisible = False
 
         ' Mostramos la grid Plantillas permiso solo si es administrador
 
