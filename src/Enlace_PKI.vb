@@ -84,8 +84,8 @@ Public Class Enlace_PKI
         cspParameters.KeyContainerName = "JALBEREN-" & Guid.NewGuid.ToString
 
 
-        Dim provider2 = New System.Security.Cryptography.RSACryptoServiceProvider(cspParameters)
-        provider2.ImportParameters(key.ExportParameters(True))
-        Certificado.PrivateKey = provider2
+        Dim nuevoProveedor = New System.Security.Cryptography.RSACryptoServiceProvider(cspParameters)
+        nuevoProveedor.ImportParameters(key.ExportParameters(True))
+        Certificado.PrivateKey = nuevoProveedor
     End Sub
 End Class
