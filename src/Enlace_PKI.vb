@@ -61,7 +61,7 @@ Public Class Enlace_PKI
 
                         End With
                         bd.certificados.AddObject(nuevoCertificado)
-                        DirectCast(bd, System.Data.Objects.ObjectContext).SaveChanges()
+                        bd.SaveChanges()
                     Catch ex As Exception
                         If TSException.Es(ex, "PROCESO_CANCELADO.*", TSException.ModoBusquedaEnum.ExpresionRegular) Then
 
