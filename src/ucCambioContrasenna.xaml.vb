@@ -45,7 +45,7 @@ Public Class ucCambioContrasenna
         End If
     End Sub
 
-    Private Sub ucpersona_ValidarControl(ByVal sender As Object, ByVal e As ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
+    Private Sub apCL_ValidarControl(ByVal sender As Object, ByVal e As ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
         Dim prop As PropiedadesTS = CType(sender.parent.propiedadests, PropiedadesTS)
         If prop IsNot Nothing Then
             Dim p = DirectCast(apCL.DataContext, bdBELTERIA.usuarios)
