@@ -229,10 +229,10 @@ Public Class Comun
                     fichConf = (From y In consulta Select New tsWPF.DiseñoGuardado With {.Descripcion = y.Descripcion, .TodosLosUsuarios = Not y.idUsuario.HasValue, .idDiseño = y.idFicheroConfiguracion}).ToList
                     f = New tsWPF.dxwDiseñoColumnas(CodigoAplicacion, DescripcionDiseño, TodosUsuarios, True, fichConf, AddressOf DelegadoEliminarPlantilla)
                     If f.ShowDialog Then
-                        Dim fc2 = ctx.ficherosconfiguracion.First(Function(x) x.idFicheroConfiguracion = f._IdDiseño)
+                        Dim fcElegido = ctx.ficherosconfiguracion.First(Function(x) x.idFicheroConfiguracion = f._IdDiseño)
                         TodosUsuarios = f._TodosLosUsuarios
                         DescripcionDiseño = f._Descripcion
-                        Return fc2.Configuracion
+                        Return fcElegido.Configuracion
                     Else
                         Return Nothing
                     End If
