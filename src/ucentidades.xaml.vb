@@ -26,9 +26,9 @@ Public Class ucentidades
         Try
             ' ToList runs the query once, and the caller's DataContext and the grid share that one
             ' list. On failure only the message is shown, and DataContext keeps its old value.
-            Dim cartas = (From e In bd.entidades Select e Order By e.RazonSocial).ToList
-            DataContext = cartas
-            gc.ItemsSource = cartas
+            Dim lista = (From e In bd.entidades Select e Order By e.RazonSocial).ToList
+            DataContext = lista
+            gc.ItemsSource = lista
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -43,8 +43,8 @@ Public Class ucentidades
     Public Sub Nuevo() Implements IApLineas.Nuevo
         Dim ef = New ucEntidad(ApLineas.OtrosParametros)
         ' The host window must be a dxwInicio, since the editor opens in its grupodoc.
-        Dim carta As dxwInicio = Window.GetWindow(Me)
-        ApCabLin.AbrirUcCL(ef, carta.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
+        Dim dwi As dxwInicio = Window.GetWindow(Me)
+        ApCabLin.AbrirUcCL(ef, dwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
     End Sub
 
     Public Sub EstableceApLin(ApLin As ApLineas) Implements IApLineas.EstableceApLin
@@ -75,10 +75,10 @@ Public Class ucentidades
     Private Sub ApLineas_Enlazar(Celda As EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
         ' This needs a current grid row. Its idEntidad opens that record, whereas Nuevo passes
         ' Nothing to open a blank one.
-        Dim idcliente As Integer = gc.CurrentItem.idEntidad
+        Dim idEntidad As Integer = gc.CurrentItem.idEntidad
         Dim f = New ucEntidad(ApLineas.OtrosParametros)
-        Dim carta As dxwInicio = Window.GetWindow(Me)
-        ApCabLin.AbrirUcCL(f, carta.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idcliente, True)
+        Dim dwi As dxwInicio = Window.GetWindow(Me)
+        ApCabLin.AbrirUcCL(f, dwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idEntidad, True)
     End Sub
 
 End Class
