@@ -147,10 +147,10 @@ Class ucEntidad
                         End If
                     Case "poblacion"
                         If e.Value IsNot Nothing Then
-                            Dim p1 As String = e.Value.ToString
+                            Dim poblacion As String = e.Value.ToString
                             ' Towns are matched by exact name; when several share a name, the
                             ' first one decides the province.
-                            Dim m = From p In bd.municipios Where p.Nombre = p1
+                            Dim m = From p In bd.municipios Where p.Nombre = poblacion
                             If m.Count > 0 Then
                                 ent.Provincia = m.First.provincias.Nombre
                             End If
@@ -171,14 +171,14 @@ Class ucEntidad
                             If Me.apCL.Estado = EstadosCablin.Nuevo Then
                                 ' The lookup uses the recomputed CIF, not the typed text.
                                 If bd.entidades.Any(Function(x) x.CIF = cif) Then
-                                    Dim ent1 As bdBELTERIA.entidades = bd.entidades.First(Function(x) x.CIF = cif)
+                                    Dim entExistente As bdBELTERIA.entidades = bd.entidades.First(Function(x) x.CIF = cif)
 
                                     If DXMessageBox.Show("Ya existen datos de la persona/sociedad con este cif. ¿Desea Recuperar dichos datos?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
                                         ' Loads the existing record in place of the new one.
                                         ' Switching to Consulta stops the save from treating it as
                                         ' new, so the duplicate check in AntesGuardar does not
                                         ' refuse it.
-                                        Me.apCL.EstableceDataContext(ent1.idEntidad, False)
+                                        Me.apCL.EstableceDataContext(entExistente.idEntidad, False)
 
                                         Me.apCL.Estado = EstadosCablin.Consulta
                                     Else
@@ -215,15 +215,15 @@ Class ucEntidad
 
     End Sub
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim RE As bdBELTERIA.entidades = Nothing
+        Dim ent As bdBELTERIA.entidades = Nothing
         Try
             If ValorCampoIndice Is Nothing Then
-                RE = New bdBELTERIA.entidades
+                ent = New bdBELTERIA.entidades
             Else
                 Try
                     Dim id As Integer = CInt(ValorCampoIndice)
                     ' First throws when no row has this id. The outer Catch rethrows that error.
-                    RE = (From r In bd.entidades Where r.idEntidad = id).First
+                    ent = (From r In bd.entidades Where r.idEntidad = id).First
                 Catch ex As Exception
                     ' A background load that finds no row also removes this screen's panel from
                     ' the document group.
@@ -236,13 +236,13 @@ Class ucEntidad
 
             End If
 
-            Me.gcComponentes.ItemsSource = RE.componentesentidades
+            Me.gcComponentes.ItemsSource = ent.componentesentidades
 
-            EstableceRE(RE)
-            EstableceRS(RE)
-            Me.DataContext = RE
-            Me.gcComponentes.ItemsSource = RE.componentesentidades
-            Return RE
+            EstableceRE(ent)
+            EstableceRS(ent)
+            Me.DataContext = ent
+            Me.gcComponentes.ItemsSource = ent.componentesentidades
+            Return ent
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         End Try
@@ -264,16 +264,16 @@ Class ucEntidad
     Private Sub EstableceRS(Ent As bdBELTERIA.entidades)
         ' Exit registers are filtered and ordered by FechaCreacion, not by an exit date. The final
         ' day is included here as well.
-        Dim l1 = From x In bd.destinatariosregistrosalida Where x.idComunicante = Ent.idEntidad And x.registrosalida.idOrgano = bdBELTERIA.Utilidades.idOrgano Order By x.registrosalida.FechaCreacion Select x.registrosalida
+        Dim l = From x In bd.destinatariosregistrosalida Where x.idComunicante = Ent.idEntidad And x.registrosalida.idOrgano = bdBELTERIA.Utilidades.idOrgano Order By x.registrosalida.FechaCreacion Select x.registrosalida
         If Me.deFechaInicioSalida.EditValue IsNot Nothing Then
             Dim finicio As Date = Me.deFechaInicioSalida.EditValue
-            l1 = l1.Where(Function(x) x.FechaCreacion >= finicio And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaCreacion)
+            l = l.Where(Function(x) x.FechaCreacion >= finicio And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaCreacion)
         End If
         If Me.deFechaFinalSalida.EditValue IsNot Nothing Then
             Dim fin As Date = CDate(Me.deFechaFinalSalida.EditValue).AddDays(1)
-            l1 = l1.Where(Function(x) x.FechaCreacion < fin And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaCreacion)
+            l = l.Where(Function(x) x.FechaCreacion < fin And x.idOrgano = bdBELTERIA.Utilidades.idOrgano).OrderBy(Function(x) x.FechaCreacion)
         End If
-        Me.gcRegistrosSalida.ItemsSource = l1.ToList
+        Me.gcRegistrosSalida.ItemsSource = l.ToList
     End Sub
 
     ''' <summary>
