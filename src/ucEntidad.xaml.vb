@@ -88,7 +88,7 @@ Class ucEntidad
         ' Dispatch is on the grid's lower-cased name, so renaming a grid in the XAML silently
         ' disables this. The "verdocumento" column shows the document, and any other column opens
         ' the register in a new tab.
-        Select Case DirectCast(Celda.View.DataControl, FrameworkElement).Name.ToLower
+        Select Case Celda.View.DataControl.Name.ToLower
             Case "gcregistrosentrada"
                 Select Case Celda.Column.FieldName.ToLower
                     Case "verdocumento"
@@ -228,7 +228,7 @@ Class ucEntidad
                     ' A background load that finds no row also removes this screen's panel from
                     ' the document group.
                     If BackGround Then
-                        CType(Comun.dwi.grupodoc, DevExpress.Xpf.Docking.LayoutGroup).Items.Remove(Me.apCL.DocPanel)
+                        Comun.dwi.grupodoc.Items.Remove(Me.apCL.DocPanel)
                     Else
                         Throw
                     End If
