@@ -75,8 +75,7 @@ Partial Public Class ucCorreo
     End Function
 
     Public Overrides Function ObtienePermisos() As Permisos
-        Dim p As New Permisos With {.Consultar = True}
-        Return p
+        Return New Permisos With {.Consultar = True}
     End Function
     Private Sub ucCorreo_DespuesGuardar(sender As Object, e As ItemClickEventArgs, OpcionGuardado As Integer) Handles Me.DespuesGuardar
         _idCorreo = ra.idCorreo

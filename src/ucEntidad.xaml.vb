@@ -45,9 +45,7 @@ Class ucEntidad
         Return bd
     End Function
     Public Function ObtienePermisos() As tsWPF.Permisos Implements IApCabLin.ObtienePermisos
-        Dim pm As tsWPF.Permisos
-        pm = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", bdBELTERIA.Utilidades.idusuario)
-        Return pm
+        Return Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", bdBELTERIA.Utilidades.idusuario)
     End Function
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
         Dim ent As bdBELTERIA.entidades = Me.apCL.DataContext

@@ -55,9 +55,8 @@ Partial Public Class ucGrupoEnumeraciones : Implements IApCabLin
 
     Private Sub tvEnumeraciones_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles tvEnumeraciones.CellValueChanged
         ' The field name is lowercased so the case of the column name does not matter.
-        Dim s As String = e.Column.FieldName.ToLower
 
-            Select Case s
+            Select Case e.Column.FieldName.ToLower
                 Case "codigo"
 
                     Dim g = CType(apCL.DataContext, gruposenumeraciones)

@@ -133,8 +133,7 @@ Public Class ucUsuario
     End Sub
 
     Public Function ObtienePermisos() As Permisos Implements IApCabLin.ObtienePermisos
-        Dim p As tsWPF.Permisos = Comun.ObtienePermisos(bd, "AP.ADMINISTRADORES", apCL.dsc.idUsuario)
-        Return p
+        Return Comun.ObtienePermisos(bd, "AP.ADMINISTRADORES", apCL.dsc.idUsuario)
     End Function
 
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
