@@ -14,7 +14,7 @@ Public Class ucGrupoUsuarios
 
 #End Region
 
-    Private Sub ucgruposusuarios_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
+    Private Sub ucGrupoUsuarios_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
         Dim pts As PropiedadesTS = CType(sender.parent.propiedadests, PropiedadesTS)
 
         If Not pts Is Nothing Then

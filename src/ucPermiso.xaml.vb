@@ -18,7 +18,7 @@ Public Class ucPermiso : Implements IApCabLin
 
     Private WithEvents apCL As ApCabLin
 
-    Private Sub ucpersona_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As tsWPF.ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
+    Private Sub ucPermiso_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As tsWPF.ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
         Dim pts As PropiedadesTS = sender.parent.propiedadests
 
         If pts IsNot Nothing Then

@@ -50,7 +50,7 @@ Public Class ucUsuario
     End Sub
 
 
-    Private Sub ucpersona_ValidarControl(sender As Object, e As ValidationEventArgs,
+    Private Sub ucUsuario_ValidarControl(sender As Object, e As ValidationEventArgs,
      ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
         Dim perprop As PropiedadesTS = sender.parent.propiedadests
         If perprop Is Nothing Then Exit Sub
