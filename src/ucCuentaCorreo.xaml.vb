@@ -82,10 +82,10 @@ Public Class ucCuentaCorreo
                 ir = New cuentascorreo() With {.idCuenta = 0}
             Else
                 Try
-                    Dim it As Integer = ValorCampoIndice
+                    Dim id As Integer = ValorCampoIndice
                     ' First throws when no row has this id. In background loads the catch then
                     ' removes the tab's panel and returns Nothing; otherwise the error is reported.
-                    ir = (From r In bd.cuentascorreo Where r.idCuenta = it).First
+                    ir = (From r In bd.cuentascorreo Where r.idCuenta = id).First
                 Catch ex As Exception
                     If BackGround Then
                         Comun.dwi.grupodoc.Items.Remove(apCL.DocPanel)

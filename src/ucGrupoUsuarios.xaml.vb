@@ -79,11 +79,11 @@ Public Class ucGrupoUsuarios
         If ValorCampoIndice Is Nothing Then
             ga = New bdBELTERIA.gruposusuarios
         Else
-            Dim jq As Integer = CInt(ValorCampoIndice)
+            Dim id As Integer = CInt(ValorCampoIndice)
             ' First throws if no group has this id, for example one deleted since the list was
             ' loaded.
             ga = (From g In bd.gruposusuarios
-                 Where g.idGrupo = jq).First
+                 Where g.idGrupo = id).First
         End If
 
         ' The users grid shows the entity's own users collection, which is empty for a new group.

@@ -89,8 +89,8 @@ Public Class ucPersona
             lgDatosUsuarios.DataContext = Nothing
         Else
             ''''ACCIÓN EDITAR'''
-            Dim js = CInt(ValorCampoIndice)
-            personas = (From p In bd.personas Where p.idPersona = js).First
+            Dim id = CInt(ValorCampoIndice)
+            personas = (From p In bd.personas Where p.idPersona = id).First
             If Not personas.usuarios Is Nothing Then
                 lgDatosUsuarios.DataContext = personas.usuarios
             End If

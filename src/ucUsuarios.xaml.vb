@@ -15,11 +15,11 @@ Public Class ucUsuarios
     Private WithEvents ApLineas As ApLineas
 
     Private Sub ApLineas_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
-        Dim c As Integer = gc.CurrentItem.idUsuario
+        Dim idUsuario As Integer = gc.CurrentItem.idUsuario
         Dim u As New ucUsuario
         Dim w As dxwInicio = Window.GetWindow(Me)
         Comun.AbrirUcCL(u, w.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc,
-        ApLineas.OtrosParametros, c, True)
+        ApLineas.OtrosParametros, idUsuario, True)
     End Sub
 
     Public ReadOnly Property Titulo As String Implements IApLineas.Titulo
