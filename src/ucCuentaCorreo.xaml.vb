@@ -49,18 +49,18 @@ Public Class ucCuentaCorreo
 
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
         ' DataContext must hold a cuentascorreo, or this conversion throws.
-        Dim ir As cuentascorreo = apCL.DataContext
-        Return ir.CuentaCorreo
+        Dim cuenta As cuentascorreo = apCL.DataContext
+        Return cuenta.CuentaCorreo
     End Function
 
     Private Sub apCL_AntesGuardar(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, ByRef Cancelar As Boolean, ByRef MensajesError As Hashtable) Handles apCL.AntesGuardar
-        Dim ir As cuentascorreo = apCL.DataContext
+        Dim cuenta As cuentascorreo = apCL.DataContext
         ' A blank or missing address skips the duplicate check entirely.
-        If ir.CuentaCorreo.NothingAVacio <> "" Then
+        If cuenta.CuentaCorreo.NothingAVacio <> "" Then
             ' Only new records are checked, so saving an existing account is never refused for
             ' matching its own stored address.
             If (apCL.Estado = EstadosCablin.NuevoCabPreDefinido OrElse
-                apCL.Estado = EstadosCablin.NuevoExplorador) AndAlso bd.cuentascorreo.Any(Function(x) x.CuentaCorreo = ir.CuentaCorreo) Then
+                apCL.Estado = EstadosCablin.NuevoExplorador) AndAlso bd.cuentascorreo.Any(Function(x) x.CuentaCorreo = cuenta.CuentaCorreo) Then
                 Cancelar = True
                 ' A new Hashtable replaces any messages already passed in.
                 MensajesError = New Hashtable
@@ -75,17 +75,17 @@ Public Class ucCuentaCorreo
     Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
     End Sub
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim ir As cuentascorreo = Nothing
+        Dim cuenta As cuentascorreo = Nothing
         Try
             If ValorCampoIndice Is Nothing Then
                 ' A new account starts with idCuenta 0.
-                ir = New cuentascorreo() With {.idCuenta = 0}
+                cuenta = New cuentascorreo() With {.idCuenta = 0}
             Else
                 Try
                     Dim id As Integer = ValorCampoIndice
                     ' First throws when no row has this id. In background loads the catch then
                     ' removes the tab's panel and returns Nothing; otherwise the error is reported.
-                    ir = (From r In bd.cuentascorreo Where r.idCuenta = id).First
+                    cuenta = (From r In bd.cuentascorreo Where r.idCuenta = id).First
                 Catch ex As Exception
                     If BackGround Then
                         Comun.dwi.grupodoc.Items.Remove(apCL.DocPanel)
@@ -94,10 +94,10 @@ Public Class ucCuentaCorreo
                     End If
                 End Try
             End If
-            Return ir
+            Return cuenta
         Catch ex As Exception
             DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message + vbCrLf + vbCrLf + ex.StackTrace, "Error en EstableceDataContext")
-            Return ir
+            Return cuenta
         End Try
     End Function
 

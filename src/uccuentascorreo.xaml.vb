@@ -21,11 +21,11 @@ Public Class uccuentascorreo
         Try
             ' ToList loads every account, ordered by address, so the grid and DataContext share
             ' one in-memory list.
-            Dim lfs As List(Of cuentascorreo) = (From c In bd.cuentascorreo
+            Dim lista As List(Of cuentascorreo) = (From c In bd.cuentascorreo
                                            Order By c.CuentaCorreo).ToList
-            DataContext = lfs
+            DataContext = lista
 
-            gc.ItemsSource = lfs
+            gc.ItemsSource = lista
         Catch ex As Exception
             ' On failure the error is shown and DataContext keeps its previous value.
             MsgBox(ex.Message)
