@@ -15,10 +15,10 @@ Public Class ucGrupoUsuarios
 #End Region
 
     Private Sub ucGrupoUsuarios_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
-        Dim pts As PropiedadesTS = CType(sender.parent.propiedadests, PropiedadesTS)
+        Dim pts As PropiedadesTS = sender.parent.propiedadests
 
         If Not pts Is Nothing Then
-            Dim g As bdBELTERIA.gruposusuarios = CType(apCL.DataContext, bdBELTERIA.gruposusuarios)
+            Dim g As bdBELTERIA.gruposusuarios = apCL.DataContext
 
             Dim NombreCampo As String = pts.NombreCampo.ToLower()
 
@@ -58,7 +58,7 @@ Public Class ucGrupoUsuarios
     End Function
 
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
-        Dim ga As bdBELTERIA.gruposusuarios = CType(apCL.DataContext, bdBELTERIA.gruposusuarios)
+        Dim ga As bdBELTERIA.gruposusuarios = apCL.DataContext
         ' A new group has no description yet, so the title may be Nothing.
         Return ga.descripcion
     End Function
@@ -93,7 +93,7 @@ Public Class ucGrupoUsuarios
     End Function
 
     Private Sub apCL_AntesEliminar(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, ByRef Cancelar As Boolean, ByRef MensajesError As System.Collections.Hashtable) Handles apCL.AntesEliminar
-        Dim g As bdBELTERIA.gruposusuarios = CType(apCL.DataContext, bdBELTERIA.gruposusuarios)
+        Dim g As bdBELTERIA.gruposusuarios = apCL.DataContext
         ' Setting Cancelar stops the delete, so a group must lose all its users before it can be
         ' removed.
         If g.usuarios.Any Then
