@@ -414,7 +414,7 @@ Namespace tsWPF
             Dim ctx = TryCast(DataContext, ObjectContext)
             If ctx Is Nothing AndAlso TypeOf ItemsSource Is System.Data.Objects.DataClasses.RelatedEnd Then
                 Try
-                    ctx = CType(ItemsSource, Object).CreateSourceQuery().Context
+                    ctx = ItemsSource.CreateSourceQuery().Context
                 Catch
                 End Try
             End If
