@@ -48,8 +48,8 @@ Namespace tsWPF
             End With
         End Sub
 
-        ''' <summary>Opens the list screen in a tab of DocumentGroup (or activates the one already open). p8, p11: not used (the app passes Nothing).</summary>
-        Public Shared Sub AbrirUcL(uc As IApLineas, DocumentGroup As DocumentGroup, dcfg As tsl5.Datos.DatosConfiguracionCliente, dcn As tsl5.Datos.DatosConexionCliente, dsc As tsl5.Datos.DatosSesionCliente, OtrosParametros As String, Optional EditarEnDobleClick As Boolean = True, Optional p8 As ApCabLin.Ayuda = Nothing, Optional FuncionDiseño As ApCabLin.Diseño = Nothing, Optional ErrorNoControlado As ErrorNoControlado = Nothing, Optional p11 As Object = Nothing)
+        ''' <summary>Opens the list screen in a tab of DocumentGroup (or activates the one already open). FuncionAyuda, p11: not used (the app passes Nothing).</summary>
+        Public Shared Sub AbrirUcL(uc As IApLineas, DocumentGroup As DocumentGroup, dcfg As tsl5.Datos.DatosConfiguracionCliente, dcn As tsl5.Datos.DatosConexionCliente, dsc As tsl5.Datos.DatosSesionCliente, OtrosParametros As String, Optional EditarEnDobleClick As Boolean = True, Optional FuncionAyuda As ApCabLin.Ayuda = Nothing, Optional FuncionDiseño As ApCabLin.Diseño = Nothing, Optional ErrorNoControlado As ErrorNoControlado = Nothing, Optional p11 As Object = Nothing)
             Dim id = Sesion.IdPestaña(uc, OtrosParametros)
             If Sesion.ActivaPestaña(DocumentGroup, id) Then Return
             Dim ap As New ApLineas(uc, DocumentGroup, dcfg, dcn, dsc, OtrosParametros, EditarEnDobleClick, FuncionDiseño, ErrorNoControlado)
