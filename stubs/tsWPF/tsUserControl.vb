@@ -124,10 +124,10 @@ Namespace tsWPF
         ''' <summary>
         ''' Opens the application in a new tab of DocumentGroup: its data, toolbar (enabled by its permissions)
         ''' and title; once loaded, its grids get Enlazar on a row's double click and their layouts, then come
-        ''' Cargado and the secondary data (which may depend on what Cargado sets). p2, p6, p7: not used
+        ''' Cargado and the secondary data (which may depend on what Cargado sets). FuncionAyuda, p6, p7: not used
         ''' (the app passes Nothing, Nothing, True).
         ''' </summary>
-        Public Sub AbreAplicacionEnPestaña(DocumentGroup As DocumentGroup, p2 As ApCabLin.Ayuda, FuncionDiseño As ApCabLin.Diseño, ErrorNoControlado As ErrorNoControlado, OtrosParametros As String, p6 As Object, p7 As Boolean)
+        Public Sub AbreAplicacionEnPestaña(DocumentGroup As DocumentGroup, FuncionAyuda As ApCabLin.Ayuda, FuncionDiseño As ApCabLin.Diseño, ErrorNoControlado As ErrorNoControlado, OtrosParametros As String, p6 As Object, p7 As Boolean)
             Me.OtrosParametros = If(OtrosParametros, "") : Me.FuncionDiseño = FuncionDiseño : FuncionError = ErrorNoControlado : Grupo = DocumentGroup
             Try
                 docpanel = Sesion.NuevaPestaña(DocumentGroup, Nothing, DescripcionRegistro, ContenedorAplicacion, Me, Me)
