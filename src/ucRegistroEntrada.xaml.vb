@@ -546,7 +546,7 @@ Public Class ucRegistroEntrada
 
     End Sub
 
-    Private Sub hlRetistroCorregido_Click(sender As Object, e As Windows.RoutedEventArgs)
+    Private Sub hlRegistroCorregido_Click(sender As Object, e As Windows.RoutedEventArgs)
         Dim idRe = DirectCast(sender.tag, Integer)
 
         Dim uccl = New ucRegistroEntrada()
@@ -556,7 +556,7 @@ Public Class ucRegistroEntrada
 
     End Sub
 
-    Private Sub hlRetistroAnulado_Click(sender As Object, e As Windows.RoutedEventArgs)
+    Private Sub hlRegistroAnulado_Click(sender As Object, e As Windows.RoutedEventArgs)
         Dim idRe = DirectCast(sender.tag, Integer)
 
         Dim uccl = New ucRegistroEntrada()

@@ -287,14 +287,14 @@ Public Class ucRegistroSalida
 
 #Region "Controles"
 
-    Private Sub hlRetistroCorregido_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub hlRegistroCorregido_Click(sender As Object, e As RoutedEventArgs)
         Dim id As Integer = sender.tag
         Dim uc As New ucRegistroSalida
         Dim win = DirectCast(Window.GetWindow(Me), dxwInicio)
         Comun.AbrirUcCL(uc, win.grupodoc, , apCL.dcfg, apCL.dcn, , apCL.dsc, apCL.OtrosParametros, id, True)
 
     End Sub
-    Private Sub hlRetistroAnulado_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub hlRegistroAnulado_Click(sender As Object, e As RoutedEventArgs)
         Dim id As Integer = sender.tag
         Dim uc As New ucRegistroSalida
         Dim win = DirectCast(Window.GetWindow(Me), dxwInicio)
