@@ -39,12 +39,6 @@ Namespace DevExpress.Xpf.Editors
 
     Public Delegate Sub ValidationEventHandler(sender As Object, e As ValidationEventArgs)
 
-    Public Enum IncrementalFilteringMode
-        [Default]
-        StartsWith
-        Contains
-    End Enum
-
     Public Enum GlyphKind
         None
         User
@@ -110,8 +104,6 @@ Namespace DevExpress.Xpf.Editors
                 SetValue(NullTextProperty, value)
             End Set
         End Property
-
-        Public Property NullValuePrompt As String
 
         Public ReadOnly Property HasValidationError As Boolean
 
@@ -611,7 +603,7 @@ Namespace DevExpress.Xpf.Editors.Settings
         Public Property ValueMember As String
         Public Property AutoComplete As Boolean
         Public Property IncrementalFiltering As Boolean?
-        Public Property IncrementalFilteringMode As IncrementalFilteringMode
+        Public Property FilterCondition As DevExpress.Data.Filtering.FilterCondition?
     End Class
 
 End Namespace

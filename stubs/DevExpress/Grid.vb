@@ -70,7 +70,6 @@ Namespace DevExpress.Xpf.Grid
         [Default]
         Value
         DisplayText
-        Display
         Custom
     End Enum
 
@@ -875,7 +874,7 @@ Namespace DevExpress.Xpf.Grid
         Public Property ShowSearchPanelMode As ShowSearchPanelMode
         Public Property AllowScrollAnimation As Boolean
         Public Property AllowPerPixelScrolling As Boolean
-        Public Property ShowValidationErrors As Boolean = True
+        Public Property ShowValidationAttributeErrors As Boolean = True
         Public Property ShowTotalSummary As Boolean
         Public Property CellStyle As Style
         Public Property RowStyle As Style

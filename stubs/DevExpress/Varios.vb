@@ -1,5 +1,5 @@
 ' Stand-in for the outside library DevExpress (small pieces reached from the app and the other stand-ins):
-' the error type of the validation errors, and the spell checker resource.
+' the error type of the validation errors, the filter condition of the lookup editors, and the spell checker resource.
 Imports System.Windows
 
 Namespace DevExpress.XtraEditors.DXErrorProvider
@@ -10,6 +10,18 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
         Information
         Warning
         Critical
+    End Enum
+
+End Namespace
+
+Namespace DevExpress.Data.Filtering
+
+    Public Enum FilterCondition
+        Contains
+        StartsWith
+        [Like]
+        [Default]
+        Equals
     End Enum
 
 End Namespace
