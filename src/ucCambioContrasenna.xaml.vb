@@ -46,7 +46,7 @@ Public Class ucCambioContrasenna
     End Sub
 
     Private Sub apCL_ValidarControl(ByVal sender As Object, ByVal e As ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
-        Dim prop As PropiedadesTS = CType(sender.parent.propiedadests, PropiedadesTS)
+        Dim prop As PropiedadesTS = sender.parent.propiedadests
         If prop IsNot Nothing Then
             Dim p = DirectCast(apCL.DataContext, bdBELTERIA.usuarios)
             Select Case prop.NombreCampo.ToLower

@@ -163,7 +163,7 @@ Public Class ucFirmanteRegistro
         Dim nombreColumna As String
 
         ' Names are lowered so they match the lowercase literals below.
-        nombreGrid = CType(Celda.View.DataControl, DevExpress.Xpf.Grid.GridControl).Name.ToLower
+        nombreGrid = Celda.View.DataControl.Name.ToLower
         nombreColumna = Celda.Column.FieldName.ToLower
 
         Select Case nombreGrid
